@@ -1,6 +1,5 @@
 Option Explicit On
 Imports System.IO
-Imports System.String
 ''' <summary>
 ''' Shared state for the whole tool: settings, folder paths, CSV record buffers, XML tag names and
 ''' message helpers. Every member is global and mutable, so any form can read or overwrite it.
