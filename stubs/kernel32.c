@@ -21,6 +21,7 @@ static FILE *open_profile(const char *name, const char *mode)
 static char *trim(char *s)
 {
     char *end;
+    if (strncmp(s, "\xEF\xBB\xBF", 3) == 0) s += 3; /* a UTF-8 byte order mark */
     while (*s == ' ' || *s == '\t') s++;
     end = s + strlen(s);
     while (end > s && strchr(" \t\r\n", end[-1])) *--end = 0;

@@ -1,0 +1,50 @@
+Imports System.Reflection
+
+''' <summary>
+''' Uses the program as a person does: starts it through basJalvotec.Main and, on a timer on the UI
+''' thread, hands each form that opens to the test once. Message boxes are read and closed.
+''' </summary>
+Public Class User
+    Public ReadOnly Messages As New List(Of String)
+    Private ReadOnly mSeen As New HashSet(Of Form)
+
+    Public Sub Run(act As Action(Of Form))
+        Dim clock = Stopwatch.StartNew()
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick,
+            Sub()
+                For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+                    If f.GetType().Name = "MessageBoxForm" Then
+                        Dim text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                        Messages.Add(CStr(text.GetValue(f)))
+                        f.Close()
+                    ElseIf f.Visible AndAlso mSeen.Add(f) Then
+                        ' Posted, so that a modal loop the action starts still gets timer ticks.
+                        f.BeginInvoke(act, f)
+                    End If
+                Next
+                If clock.Elapsed.TotalSeconds > 120 Then Application.Exit()
+            End Sub
+        timer.Start()
+        Try
+            basJalvotec.Main()
+        Finally
+            timer.Dispose()
+        End Try
+        Assert.True(clock.Elapsed.TotalSeconds <= 120, "The program did not close; messages: " & String.Join(" | ", Messages))
+    End Sub
+
+    ''' <summary>The program's own settings file and folder.</summary>
+    Public Shared ReadOnly Property AppData As String
+        Get
+            Return Application.CommonAppDataPath
+        End Get
+    End Property
+
+    ''' <summary>A new empty folder for one test's files.</summary>
+    Public Shared Function NewFolder() As String
+        Dim folder = Path.Combine(Path.GetTempPath(), "CyreNexTests", Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Return folder
+    End Function
+End Class
