@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Runtime.ExceptionServices
 
 ''' <summary>
 ''' Uses the program as a person does: starts it through basJalvotec.Main and, on a timer on the UI
@@ -7,6 +8,7 @@ Imports System.Reflection
 Public Class User
     Public ReadOnly Messages As New List(Of String)
     Private ReadOnly mSeen As New HashSet(Of Form)
+    Private mFailure As Exception
 
     Public Sub Run(act As Action(Of Form))
         Dim clock = Stopwatch.StartNew()
@@ -20,7 +22,7 @@ Public Class User
                         f.Close()
                     ElseIf f.Visible AndAlso mSeen.Add(f) Then
                         ' Posted, so that a modal loop the action starts still gets timer ticks.
-                        f.BeginInvoke(act, f)
+                        f.BeginInvoke(New MethodInvoker(Sub() Perform(act, f)))
                     End If
                 Next
                 If clock.Elapsed.TotalSeconds > 120 Then Application.Exit()
@@ -31,7 +33,18 @@ Public Class User
         Finally
             timer.Dispose()
         End Try
+        If mFailure IsNot Nothing Then ExceptionDispatchInfo.Capture(mFailure).Throw()
         Assert.True(clock.Elapsed.TotalSeconds <= 120, "The program did not close; messages: " & String.Join(" | ", Messages))
+    End Sub
+
+    ''' <summary>A failing step ends the program, and Run rethrows its exception.</summary>
+    Private Sub Perform(act As Action(Of Form), f As Form)
+        Try
+            act(f)
+        Catch ex As Exception
+            If mFailure Is Nothing Then mFailure = ex
+            Application.Exit()
+        End Try
     End Sub
 
     ''' <summary>The program's own settings file and folder.</summary>
