@@ -3,8 +3,8 @@ Public Class ConfigTests
 
     <Fact>
     Public Sub SettingsAreSavedOnOKAndShownAgainAfterARestart()
+        File.WriteAllText(AftamaINIFile, "[JALVOTEC]" & vbCrLf & "KATOPDFFOLDER=/pdf/a;/pdf/b;/pdf/c" & vbCrLf)
         Dim person As New User
-        Dim opened = 0
         person.Run(Sub(f)
                        If TypeOf f Is frmMain Then
                            DirectCast(f, frmMain).mnuSetEdit.PerformClick()
@@ -14,8 +14,6 @@ Public Class ConfigTests
                        Dim config = DirectCast(f, frmConfig)
                        config.txtMappingFile.Text = "/data/マッピング.csv"
                        config.txtIllustFolder.Text = "/data/illust"
-                       config.lstPDFFolder.Items.Clear()
-                       config.lstPDFFolder.Items.AddRange({"/pdf/a", "/pdf/b", "/pdf/c"})
                        config.lstPDFFolder.SelectedIndex = 2
                        config.btnUpList.PerformClick()
                        config.lstPDFFolder.SelectedIndex = 0

@@ -25,7 +25,10 @@ Public Class User
                         f.BeginInvoke(New MethodInvoker(Sub() Perform(act, f)))
                     End If
                 Next
-                If clock.Elapsed.TotalSeconds > 120 Then Application.Exit()
+                ' Closes the topmost form a tick, so that each modal loop ends in its turn.
+                If (mFailure IsNot Nothing OrElse clock.Elapsed.TotalSeconds > 120) AndAlso Application.OpenForms.Count > 0 Then
+                    Application.OpenForms(Application.OpenForms.Count - 1).Close()
+                End If
             End Sub
         timer.Start()
         Try
@@ -37,13 +40,12 @@ Public Class User
         Assert.True(clock.Elapsed.TotalSeconds <= 120, "The program did not close; messages: " & String.Join(" | ", Messages))
     End Sub
 
-    ''' <summary>A failing step ends the program, and Run rethrows its exception.</summary>
+    ''' <summary>A failing step closes the program's forms, and Run rethrows its exception.</summary>
     Private Sub Perform(act As Action(Of Form), f As Form)
         Try
             act(f)
         Catch ex As Exception
             If mFailure Is Nothing Then mFailure = ex
-            Application.Exit()
         End Try
     End Sub
 
