@@ -1017,9 +1017,8 @@ lblEnd:
             ' The text box is read directly, so an edited folder is used even before the settings
             ' are saved.
             If (txtOHXLSFolder.Text <> "") Then
-                ' A three-character extension pattern also matches longer extensions, so .xlsx
-                ' files are listed as well.
-                m_OHXLSFiles = Directory.GetFiles(txtOHXLSFolder.Text, "*.xls", SearchOption.TopDirectoryOnly)
+                ' The trailing "*" lists .xlsx files as well as .xls, on every platform.
+                m_OHXLSFiles = Directory.GetFiles(txtOHXLSFolder.Text, "*.xls*", SearchOption.TopDirectoryOnly)
                 isMapping = False
                 If m_OHXLSFiles.Length > 0 Then
                     For idata = 0 To m_OHXLSFiles.Length - 1

@@ -99,9 +99,9 @@ Public Class frmOHManualBook
 
             ToolStripStatusLabel1.Text = "分解要領書Excelﾌｧｲﾙ一覧の取得中..."
             Me.Refresh()
-            ' The "*.xls" pattern has a three-letter extension, so GetFiles also returns longer
-            ' extensions such as .xlsx. Every match becomes one book.
-            m_OHXLSFiles = Directory.GetFiles(txtOHXLSFolder.Text, "*.xls", SearchOption.TopDirectoryOnly)
+            ' The "*.xls*" pattern returns .xlsx files as well as .xls, on every platform. Every
+            ' match becomes one book.
+            m_OHXLSFiles = Directory.GetFiles(txtOHXLSFolder.Text, "*.xls*", SearchOption.TopDirectoryOnly)
             For I = 0 To m_OHXLSFiles.Length - 1
                 chkPDF = False
                 ToolStripStatusLabel1.Text = "分解要領書ﾌﾞｯｸ作成中(" & I + 1 & "/" & m_OHXLSFiles.Length & ")  ﾌｧｲﾙ名:" & System.IO.Path.GetFileName(m_OHXLSFiles(I))

@@ -73,7 +73,9 @@ Namespace Microsoft.Office.Interop.Excel
                         Dim sheet As New Worksheet(mApp, reader.Name)
                         While reader.Read()
                             Dim values(reader.FieldCount - 1) As Object
-                            reader.GetValues(values)
+                            For column = 0 To values.Length - 1
+                                values(column) = reader.GetValue(column)
+                            Next
                             sheet.Rows.Add(values)
                         End While
                         book.Worksheets.Add(sheet)
