@@ -89,4 +89,23 @@ Public Class AftamaTests
         Assert.Contains("(1/1)", log)
         Assert.Contains("エラーはありませんでした。処理を終了します。", log)
     End Sub
+
+    <Fact>
+    Public Sub MissingMappingFileAFolderWithoutCSVAndAnEmptyChapterFileAreLogged()
+        Dim root = MakeInputs()
+        File.Delete(root & "/map.csv")
+        Convert(root, root & "/PL/BOOK1")
+        Assert.Contains("組立番号・ｲﾗｽﾄﾏｯﾋﾟﾝｸﾞﾌｧｲﾙがありませんでした。", File.ReadAllText(root & "/SRC/Err.txt", ShiftJIS))
+
+        root = MakeInputs()
+        Directory.CreateDirectory(root & "/PL/EMPTY")
+        Convert(root, root & "/PL/EMPTY")
+        Assert.Contains("指定した部品関連ﾌｫﾙﾀﾞにはﾌｧｲﾙがありませんでした。処理を中止します。", File.ReadAllText(root & "/SRC/Err.txt", ShiftJIS))
+
+        root = MakeInputs()
+        File.WriteAllText(root & "/PL/BOOK1/Chapter.csv", "")
+        Convert(root, root & "/PL/BOOK1")
+        Assert.Contains("章節定義ﾌｧｲﾙにﾚｺｰﾄﾞがありませんでした。処理を中止します。", File.ReadAllText(root & "/SRC/Err.txt", ShiftJIS))
+        Assert.False(File.Exists(root & "/SRC/BOOK1/TOC/INDEX.TXT"))
+    End Sub
 End Class
