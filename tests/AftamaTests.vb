@@ -37,22 +37,15 @@ Public Class AftamaTests
 
     ''' <summary>Runs the conversion from the menu with the given parts-list folder; returns the messages.</summary>
     Private Shared Function Convert(root As String, plFolder As String) As List(Of String)
-        Dim person As New User
-        person.Run(Sub(f)
-                       If TypeOf f Is frmMain Then
-                           DirectCast(f, frmMain).mnuToolsaftama.PerformClick()
-                           DirectCast(f, frmMain).mnuFileExit.PerformClick()
-                           Exit Sub
-                       End If
-                       Dim form = DirectCast(f, frmJalvotec)
-                       form.txtPLFolder.Text = plFolder
-                       form.txtSRC.Text = root & "/SRC"
-                       form.txtOHXLSFolder.Text = root & "/OH"
-                       form.txtUnitBookList.Text = root & "/units.csv"
-                       form.btnConvKF.PerformClick()
-                       form.btnEnd.PerformClick()
-                   End Sub)
-        Return person.Messages
+        Return User.UseDialog(Of frmJalvotec)(Function(main) main.mnuToolsaftama,
+                              Sub(form)
+                                  form.txtPLFolder.Text = plFolder
+                                  form.txtSRC.Text = root & "/SRC"
+                                  form.txtOHXLSFolder.Text = root & "/OH"
+                                  form.txtUnitBookList.Text = root & "/units.csv"
+                                  form.btnConvKF.PerformClick()
+                                  form.btnEnd.PerformClick()
+                              End Sub)
     End Function
 
     <Fact>

@@ -5,20 +5,13 @@ Public Class CampaignTests
 
     ''' <summary>Runs the conversion from the menu; returns the messages shown.</summary>
     Private Shared Function Convert(workbook As String, src As String) As List(Of String)
-        Dim person As New User
-        person.Run(Sub(f)
-                       If TypeOf f Is frmMain Then
-                           DirectCast(f, frmMain).mnuToolsCampaign.PerformClick()
-                           DirectCast(f, frmMain).mnuFileExit.PerformClick()
-                           Exit Sub
-                       End If
-                       Dim form = DirectCast(f, frmCampaign)
-                       form.txtExcelFile.Text = workbook
-                       form.txtSRC.Text = src
-                       form.btnConvKF.PerformClick()
-                       form.btnEnd.PerformClick()
-                   End Sub)
-        Return person.Messages
+        Return User.UseDialog(Of frmCampaign)(Function(main) main.mnuToolsCampaign,
+                              Sub(form)
+                                  form.txtExcelFile.Text = workbook
+                                  form.txtSRC.Text = src
+                                  form.btnConvKF.PerformClick()
+                                  form.btnEnd.PerformClick()
+                              End Sub)
     End Function
 
     Private Shared Function PLRow(item As String, part As String) As String()

@@ -4,21 +4,14 @@ Imports System.Text
 Public Class MMManualBookTests
 
     Private Shared Function Create(input As String, pdf As String, out As String) As List(Of String)
-        Dim person As New User
-        person.Run(Sub(f)
-                       If TypeOf f Is frmMain Then
-                           DirectCast(f, frmMain).mnuToolsMMBook.PerformClick()
-                           DirectCast(f, frmMain).mnuFileExit.PerformClick()
-                           Exit Sub
-                       End If
-                       Dim form = DirectCast(f, frmCreateMMManualBook)
-                       form.txtInFolder.Text = input
-                       form.txtPDFFolder.Text = pdf
-                       form.txtOutFolder.Text = out
-                       form.btnCreateMMBook.PerformClick()
-                       form.btnEnd.PerformClick()
-                   End Sub)
-        Return person.Messages
+        Return User.UseDialog(Of frmCreateMMManualBook)(Function(main) main.mnuToolsMMBook,
+                              Sub(form)
+                                  form.txtInFolder.Text = input
+                                  form.txtPDFFolder.Text = pdf
+                                  form.txtOutFolder.Text = out
+                                  form.btnCreateMMBook.PerformClick()
+                                  form.btnEnd.PerformClick()
+                              End Sub)
     End Function
 
     <Fact>

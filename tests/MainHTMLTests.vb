@@ -14,22 +14,15 @@ Public Class MainHTMLTests
 
     ''' <summary>Runs the job from the menu on the three workbooks; returns the messages shown.</summary>
     Private Shared Function Create(models As String, oh As String, mm As String, out As String) As List(Of String)
-        Dim person As New User
-        person.Run(Sub(f)
-                       If TypeOf f Is frmMain Then
-                           DirectCast(f, frmMain).mnuToolsCreateMainHTML.PerformClick()
-                           DirectCast(f, frmMain).mnuFileExit.PerformClick()
-                           Exit Sub
-                       End If
-                       Dim form = DirectCast(f, frmCreateMainHTML)
-                       form.txtInFile.Text = models
-                       form.txtInFileOHM.Text = oh
-                       form.txtInFileMM.Text = mm
-                       form.txtOutFolder.Text = out
-                       form.btnCreateMainHTML.PerformClick()
-                       form.btnEnd.PerformClick()
-                   End Sub)
-        Return person.Messages
+        Return User.UseDialog(Of frmCreateMainHTML)(Function(main) main.mnuToolsCreateMainHTML,
+                              Sub(form)
+                                  form.txtInFile.Text = models
+                                  form.txtInFileOHM.Text = oh
+                                  form.txtInFileMM.Text = mm
+                                  form.txtOutFolder.Text = out
+                                  form.btnCreateMainHTML.PerformClick()
+                                  form.btnEnd.PerformClick()
+                              End Sub)
     End Function
 
     <Fact>

@@ -28,19 +28,13 @@ Public Class MainTests
     <Fact>
     Public Sub AboutShowsVersionAndCopyright()
         Dim version As String = "", copyright As String = ""
-        Dim person As New User
-        person.Run(Sub(f)
-                     If TypeOf f Is frmMain Then
-                         DirectCast(f, frmMain).mnuHelpAbout.PerformClick()
-                         DirectCast(f, frmMain).mnuFileExit.PerformClick()
-                     Else
-                         Dim about = DirectCast(f, frmAbout)
-                         version = about.lblVersion.Text
-                         copyright = about.lblDescription.Text
-                         Assert.NotNull(about.PictureBox1.Image)
-                         about.BtnOK.PerformClick()
-                     End If
-                 End Sub)
+        User.UseDialog(Of frmAbout)(Function(main) main.mnuHelpAbout,
+                                    Sub(about)
+                                        version = about.lblVersion.Text
+                                        copyright = about.lblDescription.Text
+                                        Assert.NotNull(about.PictureBox1.Image)
+                                        about.BtnOK.PerformClick()
+                                    End Sub)
 
         Assert.Equal("Version 1.0.0.0", version)
         Assert.Equal("Copyright © CyreNex.NET", copyright)

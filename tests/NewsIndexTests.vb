@@ -4,20 +4,13 @@ Imports System.Text
 Public Class NewsIndexTests
 
     Private Shared Function Create(newsList As String, out As String) As List(Of String)
-        Dim person As New User
-        person.Run(Sub(f)
-                       If TypeOf f Is frmMain Then
-                           DirectCast(f, frmMain).mnuToolsCreateNewsIndex.PerformClick()
-                           DirectCast(f, frmMain).mnuFileExit.PerformClick()
-                           Exit Sub
-                       End If
-                       Dim form = DirectCast(f, frmCreateNewsIndex)
-                       form.txtInFile.Text = newsList
-                       form.txtOutFolder.Text = out
-                       form.btnCreateNewsIndexHTML.PerformClick()
-                       form.btnEnd.PerformClick()
-                   End Sub)
-        Return person.Messages
+        Return User.UseDialog(Of frmCreateNewsIndex)(Function(main) main.mnuToolsCreateNewsIndex,
+                              Sub(form)
+                                  form.txtInFile.Text = newsList
+                                  form.txtOutFolder.Text = out
+                                  form.btnCreateNewsIndexHTML.PerformClick()
+                                  form.btnEnd.PerformClick()
+                              End Sub)
     End Function
 
     Private Shared Function News(code As String, category As String, id As String, day As String) As String()

@@ -4,20 +4,13 @@ Imports System.Text
 Public Class OHManualBookTests
 
     Private Shared Function Create(lists As String, out As String) As List(Of String)
-        Dim person As New User
-        person.Run(Sub(f)
-                       If TypeOf f Is frmMain Then
-                           DirectCast(f, frmMain).mnuToolsOHBook.PerformClick()
-                           DirectCast(f, frmMain).mnuFileExit.PerformClick()
-                           Exit Sub
-                       End If
-                       Dim form = DirectCast(f, frmOHManualBook)
-                       form.txtOHXLSFolder.Text = lists
-                       form.txtOutFolder.Text = out
-                       form.btnCreateOHMBook.PerformClick()
-                       form.btnEnd.PerformClick()
-                   End Sub)
-        Return person.Messages
+        Return User.UseDialog(Of frmOHManualBook)(Function(main) main.mnuToolsOHBook,
+                              Sub(form)
+                                  form.txtOHXLSFolder.Text = lists
+                                  form.txtOutFolder.Text = out
+                                  form.btnCreateOHMBook.PerformClick()
+                                  form.btnEnd.PerformClick()
+                              End Sub)
     End Function
 
     <Fact>

@@ -49,6 +49,23 @@ Public Class User
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Starts the program, opens the dialog of the menu item, hands it to use (which presses its
+    ''' buttons and closes it), then exits through File. Returns the messages shown.
+    ''' </summary>
+    Public Shared Function UseDialog(Of T As Form)(menu As Func(Of frmMain, ToolStripMenuItem), use As Action(Of T)) As List(Of String)
+        Dim person As New User
+        person.Run(Sub(f)
+                       If TypeOf f Is frmMain Then
+                           menu(DirectCast(f, frmMain)).PerformClick()
+                           DirectCast(f, frmMain).mnuFileExit.PerformClick()
+                       Else
+                           use(DirectCast(f, T))
+                       End If
+                   End Sub)
+        Return person.Messages
+    End Function
+
     ''' <summary>The program's own settings file and folder.</summary>
     Public Shared ReadOnly Property AppData As String
         Get
