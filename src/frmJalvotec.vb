@@ -304,6 +304,7 @@ Public Class frmJalvotec
 
             m_PLFolder = txtPLFolder.Text
             m_SRC = txtSRC.Text
+            m_UnitBookList = txtUnitBookList.Text
 
             m_PLcsv_cnt = 0
 

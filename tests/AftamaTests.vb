@@ -29,7 +29,9 @@ Public Class AftamaTests
         File.WriteAllLines(root & "/PL/BOOK1/DerivedBooks/D1.csv", {"DB1,t1,t2,t3,t4,t5", "1234567--02"})
         File.WriteAllText(root & "/map.csv", "1234567--01,ill1.svg" & vbCrLf, ShiftJIS)
         File.WriteAllText(root & "/illust/x1234567-02.svg", "")
-        File.WriteAllText(root & "/units.csv", "ABC,Unit" & vbCrLf)
+        Directory.CreateDirectory(root & "/PL/BOOK2")
+        File.WriteAllLines(root & "/PL/BOOK2/PL.csv", {"header", PLRow(0, "1", 1, "7654321--01", 2, "ギア", 5, "1", 6, "G-1", 9, "1", 21, "00001", 22, "T", 23, "ABC")})
+        File.WriteAllText(root & "/units.csv", "ABC,ユニット" & vbCrLf, ShiftJIS)
         WriteWorkbook(root & "/OH/OH01JA_ABCDE_Pump.xlsx", Sheet("Sheet1", {"P001", "Pump", "P-100"}))
         File.WriteAllText(AftamaINIFile, "[JALVOTEC]" & vbCrLf & "KATOMAPPINGFILE=" & root & "/map.csv" & vbCrLf & "KATOILLUSTFOLDER=" & root & "/illust" & vbCrLf & "KATOCHKPDF=N" & vbCrLf)
         Return root
@@ -78,8 +80,13 @@ Public Class AftamaTests
         Assert.StartsWith("1234567--01" & vbTab & "U-200" & vbTab & vbTab & vbTab & "U-2" & vbTab & "U-200" & vbTab & "*0", reference(1))
         Assert.Equal({"DB1" & vbTab & "t1" & vbTab & "t2" & vbTab & "t3" & vbTab & "t4" & vbTab & "t5", "I" & vbTab & "Intro" & vbTab & "序" & vbTab & "序"},
                      File.ReadAllLines(book & "/TOC/Derived_1.TXT").Take(2))
+        ' A unit book takes its name from the UNIT book list; without Chapter.csv each section is a line.
+        Assert.Equal({"ABC" & vbTab & "T" & vbTab & "00001" & vbTab & "00001 ユニット" & vbTab & "00001 ユニット" & vbTab & "00001 ユニット",
+                      "Nothing" & vbTab & vbTab & vbTab & "7654321--01" & vbTab & "1" & vbTab & "7654321--01 ギア  " & vbTab & "7654321--01   " & vbTab & "7654321--01   " & vbTab & "ギア" & vbTab & vbTab & vbTab & vbTab},
+                     File.ReadAllLines(root & "/SRC/BOOK2/TOC/INDEX.TXT"))
         Dim log = File.ReadAllText(root & "/SRC/Err.txt", ShiftJIS)
-        Assert.Contains("(1/1)", log)
+        Assert.Contains("(2/2)", log)
+        Assert.Contains("章節定義ﾌｧｲﾙがありませんでした。", log)
         Assert.Contains("エラーはありませんでした。処理を終了します。", log)
     End Sub
 
