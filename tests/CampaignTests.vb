@@ -36,9 +36,13 @@ Public Class CampaignTests
                       "NOTHING" & vbTab & vbTab & "B1" & vbTab & "Item B" & vbTab & "b3" & vbTab & "b4" & New String(CChar(vbTab), 5)},
                      File.ReadAllLines(root & "/K01/TOC/index.txt"))
         Assert.Contains("ｴﾗｰはありませんでした。", File.ReadAllText(root & "/Err.txt", Encoding.GetEncoding("Shift_JIS")))
-        Dim saved = File.ReadAllText(AftamaINIFile)
-        Assert.Contains("CAMPAIGNFILE=" & root & "/campaign.xlsx", saved)
-        Assert.Contains("CAMPAIGNSRC=" & root, saved)
+        Dim shown As String() = Nothing
+        User.UseDialog(Of frmCampaign)(Function(main) main.mnuToolsCampaign,
+                                       Sub(form)
+                                           shown = {form.txtExcelFile.Text, form.txtSRC.Text}
+                                           form.btnEnd.PerformClick()
+                                       End Sub)
+        Assert.Equal({root & "/campaign.xlsx", root}, shown)
     End Sub
 
     <Fact>
