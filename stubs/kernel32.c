@@ -28,6 +28,22 @@ static char *trim(char *s)
     return s;
 }
 
+/* Mono hands each string argument of a VB Declare back to the caller's variable after the call,
+   decoding exactly as many bytes as the string has UTF-16 characters, and throws when those bytes
+   end inside a multi-byte UTF-8 character. Zeroing them from the last whole character on keeps
+   the call from throwing; the variables handed back are ByVal copies the program drops. */
+static void end_on_whole_character(char *s)
+{
+    size_t units = 0, bytes, cut;
+    if (!s) return;
+    for (bytes = 0; s[bytes]; bytes++)
+        if (((unsigned char)s[bytes] & 0xC0) != 0x80) units += (unsigned char)s[bytes] >= 0xF0 ? 2 : 1;
+    if (units == bytes) return;
+    for (cut = units; cut > 0 && ((unsigned char)s[cut] & 0xC0) == 0x80; cut--)
+        ;
+    memset(s + cut, 0, units - cut);
+}
+
 /* The value of key in section, or NULL. line is the caller's buffer. */
 static char *find_value(FILE *f, const char *section, const char *key, char *line, int size)
 {
@@ -60,11 +76,16 @@ int GetPrivateProfileString(const char *section, const char *key, const char *de
         fclose(f);
     }
     if (!value) value = def ? def : "";
-    if (size <= 0) return 0;
-    n = (int)strlen(value);
+    n = size <= 0 ? 0 : (int)strlen(value);
     if (n > size - 1) n = size - 1;
-    memcpy(buffer, value, n);
-    buffer[n] = 0;
+    if (size > 0) {
+        memcpy(buffer, value, n);
+        buffer[n] = 0;
+    }
+    end_on_whole_character((char *)section);
+    end_on_whole_character((char *)key);
+    end_on_whole_character((char *)def);
+    end_on_whole_character((char *)file);
     return n;
 }
 
@@ -76,7 +97,7 @@ int WritePrivateProfileString(const char *section, const char *key, const char *
     char line[4096], copy[4096];
     char *old = NULL;
     size_t len = 0, cap = 0;
-    int in_section = 0, done = 0;
+    int in_section = 0, done = 0, written = 0;
     FILE *f = open_profile(file, "r");
 
     if (f) {
@@ -111,16 +132,19 @@ int WritePrivateProfileString(const char *section, const char *key, const char *
         fclose(f);
     }
     f = open_profile(file, "w");
-    if (!f) {
-        free(old);
-        return 0;
-    }
-    if (len) fwrite(old, 1, len, f);
-    if (!done) {
-        if (len && old[len - 1] != '\n') fputs("\r\n", f);
-        if (!in_section) fprintf(f, "[%s]\r\n", section);
-        fprintf(f, "%s=%s\r\n", key, value);
+    if (f) {
+        if (len) fwrite(old, 1, len, f);
+        if (!done) {
+            if (len && old[len - 1] != '\n') fputs("\r\n", f);
+            if (!in_section) fprintf(f, "[%s]\r\n", section);
+            fprintf(f, "%s=%s\r\n", key, value);
+        }
+        written = fclose(f) == 0;
     }
     free(old);
-    return fclose(f) == 0;
+    end_on_whole_character((char *)section);
+    end_on_whole_character((char *)key);
+    end_on_whole_character((char *)value);
+    end_on_whole_character((char *)file);
+    return written;
 }

@@ -6,7 +6,7 @@ Public Class ConfigTests
         File.WriteAllText(AftamaINIFile, "[JALVOTEC]" & vbCrLf & "KATOPDFFOLDER=/pdf/a;/pdf/b;/pdf/c" & vbCrLf)
         Dim messages = User.UseDialog(Of frmConfig)(Function(main) main.mnuSetEdit,
                                                      Sub(config)
-                                                         config.txtMappingFile.Text = "/data/マッピング.csv"
+                                                         config.txtMappingFile.Text = "/data/対応表.csv"
                                                          config.txtIllustFolder.Text = "/data/illust"
                                                          config.lstPDFFolder.SelectedIndex = 2
                                                          config.btnUpList.PerformClick()
@@ -25,7 +25,7 @@ Public Class ConfigTests
         messages = User.UseDialog(Of frmConfig)(Function(main) main.mnuSetEdit,
                                                  Sub(config)
                                                      shown = config
-                                                     Assert.Equal("/data/マッピング.csv", config.txtMappingFile.Text)
+                                                     Assert.Equal("/data/対応表.csv", config.txtMappingFile.Text)
                                                      Assert.Equal("/data/illust", config.txtIllustFolder.Text)
                                                      Assert.Equal({"/pdf/c", "/pdf/b"}, config.lstPDFFolder.Items.Cast(Of String)())
                                                      Assert.True(config.chkPDF.Checked)
