@@ -297,18 +297,21 @@ Public Class frmCreateMMManualBook
 
             ' The Finally block runs on every exit, including validation exits. There m_InFolder
             ' still holds the value from Load or from an earlier run.
-            If File.Exists(m_InFolder & "\Err.txt") Then
-                File.Delete(m_InFolder & "\Err.txt")
+            ' That value may be empty or gone, so the folder is checked before writing.
+            If Directory.Exists(m_InFolder) Then
+                If File.Exists(m_InFolder & "\Err.txt") Then
+                    File.Delete(m_InFolder & "\Err.txt")
+                End If
+                ' The log is written as Shift_JIS and replaces any earlier Err.txt.
+                Dim wW As New StreamWriter(m_InFolder & "\Err.txt", False, System.Text.Encoding.GetEncoding("shift_jis"))
+                Dim wCnt As Long
+                For wCnt = 0 To UBound(wStr)
+                    wW.WriteLine(wStr(wCnt))
+                Next wCnt
+                wW.Close()
+                wW.Dispose()
+                wW = Nothing
             End If
-            ' The log is written as Shift_JIS and replaces any earlier Err.txt.
-            Dim wW As New StreamWriter(m_InFolder & "\Err.txt", False, System.Text.Encoding.GetEncoding("shift_jis"))
-            Dim wCnt As Long
-            For wCnt = 0 To UBound(wStr)
-                wW.WriteLine(wStr(wCnt))
-            Next wCnt
-            wW.Close()
-            wW.Dispose()
-            wW = Nothing
 
             ToolStripStatusLabel1.Text = ""
             Refresh() '--- 02REF

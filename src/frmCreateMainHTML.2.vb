@@ -381,13 +381,16 @@ Partial Public Class frmCreateMainHTML
 
             rCode = ArrangeMessage(Errs, FErrs, EErrs, LArn)
 
-            ' 入力ﾌｧｲﾙのあるフォルダにエラーリストを作成
-            If System.IO.File.Exists(Path.GetDirectoryName(m_InFile) & "\Err.txt") = True Then
-                ' The error list goes next to the model-list Excel file, not into the output
-                ' folder. Any earlier Err.txt is replaced.
-                System.IO.File.Delete(Path.GetDirectoryName(m_InFile) & "\Err.txt")
+            ' With no model list given or saved there is no folder for the error list.
+            If m_InFile <> "" Then
+                ' 入力ﾌｧｲﾙのあるフォルダにエラーリストを作成
+                If System.IO.File.Exists(Path.GetDirectoryName(m_InFile) & "\Err.txt") = True Then
+                    ' The error list goes next to the model-list Excel file, not into the output
+                    ' folder. Any earlier Err.txt is replaced.
+                    System.IO.File.Delete(Path.GetDirectoryName(m_InFile) & "\Err.txt")
+                End If
+                rCode = AddTextFile1(Path.GetDirectoryName(m_InFile) & "\Err.txt", LArn, wMsg)
             End If
-            rCode = AddTextFile1(Path.GetDirectoryName(m_InFile) & "\Err.txt", LArn, wMsg)
 
             Me.txtInFile.Enabled = True
             Me.txtInFileMM.Enabled = True

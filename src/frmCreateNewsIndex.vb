@@ -365,19 +365,22 @@ Public Class frmCreateNewsIndex
 
             retval = ArrangeMessage(Errs, FErrs, EErrs, xlsMsgs)
 
-            xlsMsg = System.IO.Path.GetDirectoryName(m_InFile)
+            ' With no news list given or saved there is no folder for Err.txt.
+            If m_InFile <> "" Then
+                xlsMsg = System.IO.Path.GetDirectoryName(m_InFile)
 
-            ' Err.txt sits in the input workbook's folder and is deleted first, so it holds only
-            ' this run's lines.
-            If System.IO.File.Exists( _
-                xlsMsg & "\Err.txt") Then
+                ' Err.txt sits in the input workbook's folder and is deleted first, so it holds only
+                ' this run's lines.
+                If System.IO.File.Exists( _
+                    xlsMsg & "\Err.txt") Then
 
-                System.IO.File.Delete( _
-                    xlsMsg & "\Err.txt")
+                    System.IO.File.Delete( _
+                        xlsMsg & "\Err.txt")
 
+                End If
+
+                retval = AddTextFile1(xlsMsg & "\Err.txt", xlsMsgs, wErrMsg)
             End If
-
-            retval = AddTextFile1(xlsMsg & "\Err.txt", xlsMsgs, wErrMsg)
 
             txtInFile.Enabled = True
             txtOutFolder.Enabled = True

@@ -45,7 +45,7 @@ Public Class MMManualBookTests
     End Sub
 
     <Fact>
-    Public Sub AFolderWithoutXMLIsLoggedAndAMissingFolderRefused()
+    Public Sub AFolderWithoutXMLIsLoggedAndAMissingOrEmptyFolderRefused()
         Dim root = User.NewFolder()
         Dim input = root & "/MM02_Empty"
         Directory.CreateDirectory(input)
@@ -55,5 +55,9 @@ Public Class MMManualBookTests
 
         Assert.Equal({"指定された整備ﾏﾆｭｱﾙXMLﾌｧｲﾙ保存ﾌｫﾙﾀﾞは存在しません。確認してください。", "整備ﾏﾆｭｱﾙﾌﾞｯｸ作成処理終了しました。"},
                      Create(root & "/none", root, root))
+        File.Delete(AftamaINIFile)
+        File.Delete("/Err.txt")
+        Assert.Equal({"整備ﾏﾆｭｱﾙXMLﾌｧｲﾙ保存ﾌｫﾙﾀﾞが設定されていません。", "整備ﾏﾆｭｱﾙﾌﾞｯｸ作成処理終了しました。"}, Create("", root, root))
+        Assert.False(File.Exists("/Err.txt"))
     End Sub
 End Class

@@ -75,13 +75,13 @@ Public Class MainHTMLTests
 
     <Fact>
     Public Sub AnEmptyOrMissingInputIsRefused()
+        File.Delete(AftamaINIFile)
+        Assert.Equal({"機種一覧Excelﾌｧｲﾙが設定されていません。", "ﾒｲﾝHTML作成処理終了しました。"}, Create("", "", "", ""))
+
         Dim root = User.NewFolder()
         WriteWorkbook(root & "/models.xlsx", Sheet("Sheet1", ModelRow("head", "", "", "")))
-        ' The log of a refused run goes beside the model list that the settings hold from the last run.
-        File.WriteAllText(AftamaINIFile, "[JALVOTEC]" & vbCrLf & "CREATEMAINHTMLINFILE=" & root & "/models.xlsx" & vbCrLf)
-        Assert.Equal({"機種一覧Excelﾌｧｲﾙが設定されていません。", "ﾒｲﾝHTML作成処理終了しました。"}, Create("", "", "", ""))
-        Assert.True(File.Exists(root & "/Err.txt"))
         Assert.Equal({"指定された分解要領書一覧Excelﾌｧｲﾙは存在しません。確認してください。", "ﾒｲﾝHTML作成処理終了しました。"},
                      Create(root & "/models.xlsx", root & "/none.xlsx", "", ""))
+        Assert.True(File.Exists(root & "/Err.txt"))
     End Sub
 End Class

@@ -40,7 +40,7 @@ Public Class NewsIndexTests
     End Sub
 
     <Fact>
-    Public Sub AListWithoutNewsAndAMissingListAreReported()
+    Public Sub AListWithoutNewsIsReportedAndAMissingOrEmptyListRefused()
         Dim root = User.NewFolder()
         Directory.CreateDirectory(root & "/out")
         WriteWorkbook(root & "/news.xlsx", Sheet("Sheet1", News("CODE", "CAT", "ID", "DATE")))
@@ -49,5 +49,7 @@ Public Class NewsIndexTests
 
         Assert.Equal({"指定されたﾆｭｰｽ一覧Excelﾌｧｲﾙは存在しません。確認してください。", "ﾆｭｰｽ目次HTML作成処理終了しました。"},
                      Create(root & "/none.xlsx", root & "/out"))
+        File.Delete(AftamaINIFile)
+        Assert.Equal({"ﾆｭｰｽ一覧Excelﾌｧｲﾙが設定されていません。", "ﾆｭｰｽ目次HTML作成処理終了しました。"}, Create("", ""))
     End Sub
 End Class
