@@ -51,6 +51,7 @@ Public Class VBStrings
 			LenB(str) - Start + 1 < Length Then
 			Length = LenB(str) - Start + 1 '長さを標準にする
 		End If
+		If Length <= 0 Then Return ""
 
 		'取り出してStringにする
 		With System.Text.Encoding.GetEncoding("Shift-JIS")
@@ -59,7 +60,7 @@ Public Class VBStrings
 			Dim Result As String = .GetString(buf)
 
 			'buf、最後の文字列が途中で切れているかもしれない
-			Dim idx As Integer = LenB(Result) - Start + 1
+			Dim idx As Integer = LenB(Result)
 
 			' A trailing NUL character is dropped from the decoded text.
 			If Asc(Microsoft.VisualBasic.Right(Result, 1)) = 0 Then

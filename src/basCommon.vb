@@ -130,7 +130,7 @@ Module basCommon
 
         If File.Exists(OutFileName) Then
             Dim attr As Integer = GetFileAttr(OutFileName)
-            If attr > 0 Then
+            If attr > 0 And attr <> 32 Then
                 LoadMSXSL2 = attr
                 Exit Function
             End If
@@ -169,7 +169,7 @@ Module basCommon
         xslt.Transform(xmldoc.CreateReader(), xsltArgument, sw)
         sw.Close()
 
-        LoadMSXSL2 = 0
+        LoadMSXSL2 = Err.Number
 
     End Function
 
@@ -181,7 +181,7 @@ Module basCommon
 
         If File.Exists(OutFileName) Then
             Dim attr As Integer = GetFileAttr(OutFileName)
-            If attr > 0 Then
+            If attr > 0 And attr <> 32 Then
                 LoadMSXSL4 = attr
                 Exit Function
             End If
@@ -219,7 +219,7 @@ Module basCommon
         xslt.Transform(xmldoc.CreateReader(), xsltArgument, sw)
         sw.Close()
 
-        LoadMSXSL4 = 0
+        LoadMSXSL4 = Err.Number
 
     End Function
 
@@ -378,7 +378,7 @@ L0:
                 strOut(UBound(strOut)) = strItems(i)
                 ReDim Preserve strOut(UBound(strOut) + 1)
             Next
-            If UBound(strOut) >= 0 And Len(Trim(strOut(0))) > 0 Then
+            If UBound(strOut) >= 0 Then
                 ReDim Preserve strOut(UBound(strOut) - 1)
             End If
         End If
@@ -473,7 +473,7 @@ L0:
 
         strTempFileName = New String(vbNullChar, Max_path2)
         L = GetTempFileName(strPathName, "TIP", 0, strTempFileName)
-        strTempFileName = Left(strTempFileName, L)
+        strTempFileName = Left(strTempFileName, InStr(strTempFileName, vbNullChar) - 1)
     End Sub
 
     Public Sub SVGScale(ByRef MData() As Single, ByRef wWidth As Single, ByRef wHeight As Single)
@@ -507,8 +507,8 @@ L0:
                             blnStart = True
 
                             RecSNum = i + 1
-                            If InStr(Recs(i), ">") > 0 Then
-                                ORec = Mid(Recs(i), k - 1, InStr(Recs(i), ">"))
+                            If InStr(k, Recs(i), ">") > 0 Then
+                                ORec = Mid(Recs(i), k - 1, InStr(k, Recs(i), ">") - k + 2)
                                 RecENum = i + 1
                                 blnEnd = True
                                 Exit For
@@ -535,6 +535,8 @@ L0:
 
         If blnStart = False Or blnEnd = False Then
             intError = 3
+        Else
+            intError = 0
         End If
     End Sub
 
@@ -579,7 +581,7 @@ L0:
         For i = 0 To UBound(strs1)
             If InStr(strs1(i), ":") > 0 Then
                 strs2 = Split(strs1(i), ":")
-                If InStr(strs1(i), "=") > 0 Then
+                If InStr(strs2(1), "=") > 0 Then
                     strs3 = Split(strs2(1), "=")
                     If InStr(strs3(1), "ns_graphs") > 0 Then
                         idx = i

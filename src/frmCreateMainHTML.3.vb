@@ -58,7 +58,7 @@ Partial Public Class frmCreateMainHTML
         ' ファイル操作オブジェクトの生成
         fso = CreateObject("Scripting.FileSystemObject")
 
-        fso.CreateFolder(Folder)
+        System.IO.Directory.CreateDirectory(Folder)
 
         ' オブジェクトの解放
         fso = Nothing
