@@ -117,64 +117,64 @@ Public Class frmCreateMMManualBook
         Dim wMSG As String
         Dim wStr() As String
         Dim iRtn As Integer
+        '整備ﾏﾆｭｱﾙXMLﾌｧｲﾙ保存ﾌｫﾙﾀﾞのチェック
+        If Len(Trim(txtInFolder.Text)) = 0 Then
+            MessageBox.Show("整備ﾏﾆｭｱﾙXMLﾌｧｲﾙ保存ﾌｫﾙﾀﾞが設定されていません。",
+                "ｴﾗｰ", MessageBoxButtons.OK,
+                MessageBoxIcon.Exclamation)
+            txtInFolder.Focus()
+            Exit Sub
+        End If
+
+        If System.IO.Directory.Exists(txtInFolder.Text) Then
+            m_InFolder = txtInFolder.Text
+        Else
+            MessageBox.Show("指定された整備ﾏﾆｭｱﾙXMLﾌｧｲﾙ保存ﾌｫﾙﾀﾞは存在しません。確認してください。",
+                "ｴﾗｰ", MessageBoxButtons.OK,
+                MessageBoxIcon.Exclamation)
+            txtInFolder.Focus()
+            Exit Sub
+        End If
+
+        '印刷用PDFﾌｫﾙﾀﾞのチェック
+        If Len(Trim(txtPDFFolder.Text)) = 0 Then
+            MessageBox.Show("印刷用PDFﾌｫﾙﾀﾞが設定されていません。",
+                "ｴﾗｰ", MessageBoxButtons.OK,
+                MessageBoxIcon.Exclamation)
+            txtPDFFolder.Focus()
+            Exit Sub
+        End If
+
+        If System.IO.Directory.Exists(txtPDFFolder.Text) Then
+            m_PDFFolder = txtPDFFolder.Text
+        Else
+            MessageBox.Show("指定された印刷用PDFﾌｫﾙﾀﾞは存在しません。確認してください。",
+                "ｴﾗｰ", MessageBoxButtons.OK,
+                MessageBoxIcon.Exclamation)
+            txtPDFFolder.Focus()
+            Exit Sub
+        End If
+
+        '出力用フォルダのチェック
+        If Len(Trim(txtOutFolder.Text)) = 0 Then
+            MessageBox.Show("出力先ﾌｫﾙﾀﾞが設定されていません。",
+                "ｴﾗｰ", MessageBoxButtons.OK,
+                MessageBoxIcon.Exclamation)
+            txtOutFolder.Focus()
+            Exit Sub
+        End If
+
+        If System.IO.Directory.Exists(txtOutFolder.Text) Then
+            m_OutFolder = txtOutFolder.Text
+        Else
+            MessageBox.Show("指定された出力先ﾌｫﾙﾀﾞは存在しません。確認してください。",
+                "ｴﾗｰ", MessageBoxButtons.OK,
+                MessageBoxIcon.Exclamation)
+            txtOutFolder.Focus()
+            Exit Sub
+        End If
+
         Try
-            '整備ﾏﾆｭｱﾙXMLﾌｧｲﾙ保存ﾌｫﾙﾀﾞのチェック
-            If Len(Trim(txtInFolder.Text)) = 0 Then
-                MessageBox.Show("整備ﾏﾆｭｱﾙXMLﾌｧｲﾙ保存ﾌｫﾙﾀﾞが設定されていません。",
-                    "ｴﾗｰ", MessageBoxButtons.OK,
-                    MessageBoxIcon.Exclamation)
-                txtInFolder.Focus()
-                Exit Sub
-            End If
-
-            If System.IO.Directory.Exists(txtInFolder.Text) Then
-                m_InFolder = txtInFolder.Text
-            Else
-                MessageBox.Show("指定された整備ﾏﾆｭｱﾙXMLﾌｧｲﾙ保存ﾌｫﾙﾀﾞは存在しません。確認してください。",
-                    "ｴﾗｰ", MessageBoxButtons.OK,
-                    MessageBoxIcon.Exclamation)
-                txtInFolder.Focus()
-                Exit Sub
-            End If
-
-            '印刷用PDFﾌｫﾙﾀﾞのチェック
-            If Len(Trim(txtPDFFolder.Text)) = 0 Then
-                MessageBox.Show("印刷用PDFﾌｫﾙﾀﾞが設定されていません。",
-                    "ｴﾗｰ", MessageBoxButtons.OK,
-                    MessageBoxIcon.Exclamation)
-                txtPDFFolder.Focus()
-                Exit Sub
-            End If
-
-            If System.IO.Directory.Exists(txtPDFFolder.Text) Then
-                m_PDFFolder = txtPDFFolder.Text
-            Else
-                MessageBox.Show("指定された印刷用PDFﾌｫﾙﾀﾞは存在しません。確認してください。",
-                    "ｴﾗｰ", MessageBoxButtons.OK,
-                    MessageBoxIcon.Exclamation)
-                txtPDFFolder.Focus()
-                Exit Sub
-            End If
-
-            '出力用フォルダのチェック
-            If Len(Trim(txtOutFolder.Text)) = 0 Then
-                MessageBox.Show("出力先ﾌｫﾙﾀﾞが設定されていません。",
-                    "ｴﾗｰ", MessageBoxButtons.OK,
-                    MessageBoxIcon.Exclamation)
-                txtOutFolder.Focus()
-                Exit Sub
-            End If
-
-            If System.IO.Directory.Exists(txtOutFolder.Text) Then
-                m_OutFolder = txtOutFolder.Text
-            Else
-                MessageBox.Show("指定された出力先ﾌｫﾙﾀﾞは存在しません。確認してください。",
-                    "ｴﾗｰ", MessageBoxButtons.OK,
-                    MessageBoxIcon.Exclamation)
-                txtOutFolder.Focus()
-                Exit Sub
-            End If
-
             m_InFolder = txtInFolder.Text
             m_PDFFolder = txtPDFFolder.Text
             m_OutFolder = txtOutFolder.Text
@@ -295,23 +295,18 @@ Public Class frmCreateMMManualBook
             ' name parts.
             iRtn = basJalvotec.ArrangeMessage(Errs, FErrs, EErrs, wStr)
 
-            ' The Finally block runs on every exit, including validation exits. There m_InFolder
-            ' still holds the value from Load or from an earlier run.
-            ' That value may be empty or gone, so the folder is checked before writing.
-            If Directory.Exists(m_InFolder) Then
-                If File.Exists(m_InFolder & "\Err.txt") Then
-                    File.Delete(m_InFolder & "\Err.txt")
-                End If
-                ' The log is written as Shift_JIS and replaces any earlier Err.txt.
-                Dim wW As New StreamWriter(m_InFolder & "\Err.txt", False, System.Text.Encoding.GetEncoding("shift_jis"))
-                Dim wCnt As Long
-                For wCnt = 0 To UBound(wStr)
-                    wW.WriteLine(wStr(wCnt))
-                Next wCnt
-                wW.Close()
-                wW.Dispose()
-                wW = Nothing
+            If File.Exists(m_InFolder & "\Err.txt") Then
+                File.Delete(m_InFolder & "\Err.txt")
             End If
+            ' The log is written as Shift_JIS and replaces any earlier Err.txt.
+            Dim wW As New StreamWriter(m_InFolder & "\Err.txt", False, System.Text.Encoding.GetEncoding("shift_jis"))
+            Dim wCnt As Long
+            For wCnt = 0 To UBound(wStr)
+                wW.WriteLine(wStr(wCnt))
+            Next wCnt
+            wW.Close()
+            wW.Dispose()
+            wW = Nothing
 
             ToolStripStatusLabel1.Text = ""
             Refresh() '--- 02REF
@@ -566,6 +561,11 @@ L0:
                 Else
                     wChildren2 = Node.ChildNodes
                     For Each wNode2 In wChildren2
+                        ' Each child is searched before a chapter is appended to it, so the chapter
+                        ' just appended is never matched again, even when its id equals the parent id.
+                        If wNode2.HasChildNodes Then
+                            iReturn = AddHeadNode(intNodeLevel, wNode2, XMLFile)
+                        End If
                         ' A deeper heading is appended under every Chapter whose id equals the
                         ' parent level's id, searched through the whole tree. Duplicate parent ids
                         ' get one copy each, with one PDF copy each.
@@ -594,6 +594,7 @@ L0:
 
 
                                         iReturn = CopyPrintPDF(Path.GetFileNameWithoutExtension(XMLFile))
+                                        If iReturn <> 0 Then AddMessage(Errs, "0", MsgBoxStyle.Critical, "印刷用PDFﾌｧｲﾙのｺﾋﾟｰに失敗しました。ﾌｧｲﾙ名：" & XMLFile)
                                         a2 = xDoc.CreateAttribute("id")
                                         a2.Value = m_HeadsID(intNodeLevel)
                                         instance_chapter.Attributes.SetNamedItem(a2)
@@ -601,11 +602,6 @@ L0:
                                     End If
                                 End If
                             Next
-                        End If
-                        ' This descends into each child, including the chapter just appended. That
-                        ' child matches again only if its own id equals the parent id.
-                        If wNode2.HasChildNodes Then
-                            iReturn = AddHeadNode(intNodeLevel, wNode2, XMLFile)
                         End If
                     Next
                 End If

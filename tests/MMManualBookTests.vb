@@ -23,6 +23,7 @@ Public Class MMManualBookTests
         Next
         File.WriteAllText(input & "/a.xml", "<manual><story><head1 id=""c1"">Chapter 1</head1><head2 id=""s1"">Section 1</head2></story></manual>")
         File.WriteAllText(input & "/b.xml", "<manual><story><head1 id=""c2"">Chapter 2</head1><head2 id=""s2"">Section 2</head2></story></manual>")
+        File.WriteAllText(input & "/c.xml", "<manual><story><head1 id=""x"">Chapter 3</head1><head2 id=""x"">Section 3</head2></story></manual>")
         File.WriteAllText(input & "/bad.xml", "<manual><story>")
         File.WriteAllText(input & "/pic.jpg", "jpg")
         File.WriteAllText(root & "/pdf/A-print.pdf", "print A")
@@ -36,6 +37,7 @@ Public Class MMManualBookTests
         Assert.Equal("Chapter 1", index.SelectSingleNode("/Book/Chapter[@id='c1']/@ja_title").Value)
         Assert.Equal("a.xml", index.SelectSingleNode("/Book/Chapter[@id='c1']/Chapter[@id='s1']/@id_p").Value)
         Assert.Equal("Section 2", index.SelectSingleNode("/Book/Chapter[@id='c2']/Chapter[@id='s2']/@ja_title").Value)
+        Assert.Equal(1, index.SelectNodes("//Chapter[@ja_title='Section 3']").Count)
         Assert.True(File.Exists(book & "/skipindex"))
         Assert.Equal("print A", File.ReadAllText(book & "/PDF/a.pdf"))
         Assert.False(File.Exists(book & "/PDF/b.pdf"))
@@ -53,11 +55,12 @@ Public Class MMManualBookTests
         Assert.Contains("指定したﾌｫﾙﾀﾞに整備ﾏﾆｭｱﾙXMLﾌｧｲﾙは1つもありませんでした。確認してください。", File.ReadAllText(input & "/Err.txt", Encoding.GetEncoding("Shift_JIS")))
         Assert.False(Directory.Exists(root & "/MM02"))
 
-        Assert.Equal({"指定された整備ﾏﾆｭｱﾙXMLﾌｧｲﾙ保存ﾌｫﾙﾀﾞは存在しません。確認してください。", "整備ﾏﾆｭｱﾙﾌﾞｯｸ作成処理終了しました。"},
-                     Create(root & "/none", root, root))
+        File.Delete(input & "/Err.txt")
+        Assert.Equal({"指定された整備ﾏﾆｭｱﾙXMLﾌｧｲﾙ保存ﾌｫﾙﾀﾞは存在しません。確認してください。"}, Create(root & "/none", root, root))
+        Assert.False(File.Exists(input & "/Err.txt"))
         File.Delete(AftamaINIFile)
         File.Delete("/Err.txt")
-        Assert.Equal({"整備ﾏﾆｭｱﾙXMLﾌｧｲﾙ保存ﾌｫﾙﾀﾞが設定されていません。", "整備ﾏﾆｭｱﾙﾌﾞｯｸ作成処理終了しました。"}, Create("", root, root))
+        Assert.Equal({"整備ﾏﾆｭｱﾙXMLﾌｧｲﾙ保存ﾌｫﾙﾀﾞが設定されていません。"}, Create("", root, root))
         Assert.False(File.Exists("/Err.txt"))
     End Sub
 End Class
