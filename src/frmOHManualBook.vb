@@ -46,38 +46,38 @@ Public Class frmOHManualBook
         Dim Msg() As String
         Dim I As Long
         Dim Lp As Integer
+        If Len(Trim(txtOHXLSFolder.Text)) = 0 Then
+            MessageBox.Show("分解要領書Excelﾌｧｲﾙ保存ﾌｫﾙﾀﾞが設定されていません。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            txtOHXLSFolder.Focus()
+            Exit Sub
+        End If
+        If Directory.Exists(txtOHXLSFolder.Text) Then
+            m_OHXLSFolder = txtOHXLSFolder.Text
+        Else
+            MessageBox.Show("指定された出力先ﾌｫﾙﾀﾞは存在しません。確認してください。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            txtOHXLSFolder.Focus()
+            Exit Sub
+        End If
+        If Len(Trim(txtOutFolder.Text)) = 0 Then
+            MessageBox.Show("出力先ﾌｫﾙﾀﾞが設定されていません。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            txtOutFolder.Focus()
+            Exit Sub
+        End If
+        If Directory.Exists(txtOutFolder.Text) Then
+            m_OutFolder = txtOutFolder.Text
+        Else
+            MessageBox.Show("指定された出力先ﾌｫﾙﾀﾞは存在しません。確認してください。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            txtOutFolder.Focus()
+            Exit Sub
+        End If
+        ' A run requires at least one configured PDF folder, judged by the name of the first
+        ' entry only. Or evaluates both sides, so Folders(0) is read even when Length is 0.
+        If Len(Trim(m_PDFFolders.Folders(0).FolderName)) = 0 Or m_PDFFolders.Length = 0 Then
+            MessageBox.Show("分解要領書用PDFﾌｧｲﾙが存在するﾌｫﾙﾀﾞが指定されていません。確認してください。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            txtOutFolder.Focus()
+            Exit Sub
+        End If
         Try
-            If Len(Trim(txtOHXLSFolder.Text)) = 0 Then
-                MessageBox.Show("分解要領書Excelﾌｧｲﾙ保存ﾌｫﾙﾀﾞが設定されていません。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                txtOHXLSFolder.Focus()
-                Exit Sub
-            End If
-            If Directory.Exists(txtOHXLSFolder.Text) Then
-                m_OHXLSFolder = txtOHXLSFolder.Text
-            Else
-                MessageBox.Show("指定された出力先ﾌｫﾙﾀﾞは存在しません。確認してください。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                txtOHXLSFolder.Focus()
-                Exit Sub
-            End If
-            If Len(Trim(txtOutFolder.Text)) = 0 Then
-                MessageBox.Show("出力先ﾌｫﾙﾀﾞが設定されていません。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                txtOutFolder.Focus()
-                Exit Sub
-            End If
-            If Directory.Exists(txtOutFolder.Text) Then
-                m_OutFolder = txtOutFolder.Text
-            Else
-                MessageBox.Show("指定された出力先ﾌｫﾙﾀﾞは存在しません。確認してください。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                txtOutFolder.Focus()
-                Exit Sub
-            End If
-            ' A run requires at least one configured PDF folder, judged by the name of the first
-            ' entry only. Or evaluates both sides, so Folders(0) is read even when Length is 0.
-            If Len(Trim(m_PDFFolders.Folders(0).FolderName)) = 0 Or m_PDFFolders.Length = 0 Then
-                MessageBox.Show("分解要領書用PDFﾌｧｲﾙが存在するﾌｫﾙﾀﾞが指定されていません。確認してください。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                txtOutFolder.Focus()
-                Exit Sub
-            End If
             '初期表示として保持
             clsAftamaini.CREATEOHMXLSFOLDER = txtOHXLSFolder.Text
             clsAftamaini.CREATEOHMXLSOUTFOLDER = txtOutFolder.Text
@@ -128,8 +128,6 @@ Public Class frmOHManualBook
 
             Lp = ArrangeMessage(Errs, FErrs, EErrs, Msg)
             If IO.File.Exists(m_OHXLSFolder & "\Err.txt") Then IO.File.Delete(m_OHXLSFolder & "\Err.txt")
-            ' m_OHXLSFolder may still hold the INI value when validation failed, so the folder is
-            ' checked before writing.
             If Directory.Exists(m_OHXLSFolder) Then
                 ' Shift_JIS is used because the log holds Japanese text.
                 Dim sw As New System.IO.StreamWriter(m_OHXLSFolder & "\Err.txt", False, Encoding.GetEncoding("shift_jis"))
@@ -278,7 +276,7 @@ Public Class frmOHManualBook
             End If
             '出力先フォルダの作成
             If Directory.Exists(m_OutFolder & "\" & BookCode) Then
-                Call DeleteFolder(m_OutFolder & "\" & BookCode, True)
+                If DeleteFolder(m_OutFolder & "\" & BookCode, True) <> 0 Then Throw New IOException()
             End If
             Directory.CreateDirectory(m_OutFolder & "\" & BookCode)
             Directory.CreateDirectory(m_OutFolder & "\" & BookCode & "\HTML")

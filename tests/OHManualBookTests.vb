@@ -51,7 +51,8 @@ Public Class OHManualBookTests
     Public Sub NoPDFFolderInTheSettingsIsRefused()
         Dim root = User.NewFolder()
         File.WriteAllText(AftamaINIFile, "[JALVOTEC]" & vbCrLf & "KATOPDFFOLDER=" & vbCrLf)
-        Assert.Equal({"分解要領書用PDFﾌｧｲﾙが存在するﾌｫﾙﾀﾞが指定されていません。確認してください。", "分解要領書ﾌﾞｯｸ作成処理終了しました。"},
-                     Create(root, root))
+        File.WriteAllText(root & "/Err.txt", "last run")
+        Assert.Equal({"分解要領書用PDFﾌｧｲﾙが存在するﾌｫﾙﾀﾞが指定されていません。確認してください。"}, Create(root, root))
+        Assert.Equal("last run", File.ReadAllText(root & "/Err.txt"))
     End Sub
 End Class
