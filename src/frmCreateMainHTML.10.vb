@@ -63,14 +63,14 @@ Partial Public Class frmCreateMainHTML
                             ' The code is compared only with the last code that made an item. A
                             ' code that reappears after a different one produces a second
                             ' CategoryItem.
-                            If .Cells(mXLNo, 1).Text <> mBcode Then
+                            If StrConv(Trim(.Cells(mXLNo, 1).Text), vbNarrow) <> mBcode Then
                                 mBcode = .Cells(mXLNo, 1).Text
-                                mBcode = StrConv(.Cells(mXLNo, 1).Text, vbNarrow)
+                                mBcode = StrConv(Trim(.Cells(mXLNo, 1).Text), vbNarrow)
                                 mCategoryItemNode = mJalvotecMainIndex.CreateElement("CategoryItem")
                                 mAttr = mJalvotecMainIndex.CreateAttribute("id_c")
                                 ' The id is the cell text plus "MM", e.g. "A1" gives "A1MM".
                                 ' Columns 2 to 4 hold the Japanese, English and Chinese names.
-                                mAttr.Value = .Cells(mXLNo, 1).Text + "MM"
+                                mAttr.Value = Trim(.Cells(mXLNo, 1).Text) + "MM"
                                 mCategoryItemNode.Attributes.SetNamedItem(mAttr)
                                 mAttr = mJalvotecMainIndex.CreateAttribute("JP_CATEGORY")
                                 mAttr.Value = .Cells(mXLNo, 2).Text
@@ -149,11 +149,11 @@ Partial Public Class frmCreateMainHTML
                                     mXLSpec = ""
                                     mKBook = ""
                                 End If
-                                mXLSpec = .Cells(mXLNo, 1).Text
+                                mXLSpec = Trim(.Cells(mXLNo, 1).Text)
                                 mPCateNode = mJalvotecMainIndex.CreateElement("ProductCategory")
                                 mAttr = mJalvotecMainIndex.CreateAttribute("CategoryID")
                                 ' The CategoryID is the code plus "M", e.g. "A1" gives "A1M".
-                                mAttr.Value = .Cells(mXLNo, 1).Text() + "M"
+                                mAttr.Value = mXLSpec + "M"
                                 mPCateNode.Attributes.SetNamedItem(mAttr)
                                 mAttr = mJalvotecMainIndex.CreateAttribute("title")
                                 mAttr.Value = .Cells(mXLNo, 2).Text
@@ -188,8 +188,9 @@ Partial Public Class frmCreateMainHTML
                                         mAttr.Value = "ZH"
                                         mKBookNode.Attributes.SetNamedItem(mAttr)
                                     Case Else
-                                        ' A row with any other suffix gets no attributes, is not
-                                        ' appended here, and does not add to mKBookCnt.
+                                        ' A row with any other suffix adds no book and does not add
+                                        ' to mKBookCnt; the last book added stays pending.
+                                        mKBookNode = mPCateNode.LastChild
                                         GoTo [Continue]
                                 End Select
                                 mAttr = mJalvotecMainIndex.CreateAttribute("title")
@@ -204,7 +205,7 @@ Partial Public Class frmCreateMainHTML
                                 mAttr = mJalvotecMainIndex.CreateAttribute("JalvotecBookID")
                                 ' The book ID drops the two-character suffix, e.g. "ABC123JA"
                                 ' gives "ABC123". id_b keeps the full code.
-                                mAttr.Value = Mid$(.Cells(mXLNo, 9).Text, 1, (Len(Trim$(.Cells(mXLNo, 9).Text)) - 2))
+                                mAttr.Value = Mid$(Trim$(.Cells(mXLNo, 9).Text), 1, (Len(Trim$(.Cells(mXLNo, 9).Text)) - 2))
                                 mKBookNode.Attributes.SetNamedItem(mAttr)
                                 mAttr = mJalvotecMainIndex.CreateAttribute("id_b")
                                 mAttr.Value = .Cells(mXLNo, 9).Text
@@ -226,8 +227,8 @@ Partial Public Class frmCreateMainHTML
                         BookNode = mPCateNode.AppendChild(mKBookNode)
                         mKBookNode = Nothing
                     End If
+                    mCatgNode = mSecNode.AppendChild(mPCateNode)
                 End If
-                mCatgNode = mSecNode.AppendChild(mPCateNode)
             End With
             Return 0
         Catch ex As Exception

@@ -49,66 +49,63 @@ Partial Public Class frmCreateMainHTML
         Dim i, j As Integer
         Dim pcount As Long
         Dim scount As Integer
-        Try
-
-            ' Exit Sub inside this Try still runs the Finally block, so the error list is
-            ' written and the end message shown even when an input check stops the run.
-            If Len(Trim(txtInFile.Text)) = 0 Then
-                MessageBox.Show("機種一覧Excelﾌｧｲﾙが設定されていません。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        If Len(Trim(txtInFile.Text)) = 0 Then
+            MessageBox.Show("機種一覧Excelﾌｧｲﾙが設定されていません。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            txtInFile.Focus()
+            Exit Sub
+        Else
+            If System.IO.File.Exists(txtInFile.Text) = True Then
+                m_InFile = txtInFile.Text
+            Else
+                MessageBox.Show("指定された機種一覧Excelﾌｧｲﾙは存在しません。確認してください。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 txtInFile.Focus()
                 Exit Sub
-            Else
-                If System.IO.File.Exists(txtInFile.Text) = True Then
-                    m_InFile = txtInFile.Text
-                Else
-                    MessageBox.Show("指定された機種一覧Excelﾌｧｲﾙは存在しません。確認してください。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                    txtInFile.Focus()
-                    Exit Sub
-                End If
             End If
+        End If
 
-            If Len(Trim(txtInFileOHM.Text)) = 0 Then
-                MessageBox.Show("分解要領書一覧Excelﾌｧｲﾙが設定されていません。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        If Len(Trim(txtInFileOHM.Text)) = 0 Then
+            MessageBox.Show("分解要領書一覧Excelﾌｧｲﾙが設定されていません。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            txtInFileOHM.Focus()
+            Exit Sub
+        Else
+            If System.IO.File.Exists(txtInFileOHM.Text) = True Then
+                m_InFileOHM = txtInFileOHM.Text
+            Else
+                MessageBox.Show("指定された分解要領書一覧Excelﾌｧｲﾙは存在しません。確認してください。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 txtInFileOHM.Focus()
                 Exit Sub
-            Else
-                If System.IO.File.Exists(txtInFileOHM.Text) = True Then
-                    m_InFileOHM = txtInFileOHM.Text
-                Else
-                    MessageBox.Show("指定された分解要領書一覧Excelﾌｧｲﾙは存在しません。確認してください。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                    txtInFileOHM.Focus()
-                    Exit Sub
-                End If
             End If
+        End If
 
-            If Len(Trim(txtInFileMM.Text)) = 0 Then
-                MessageBox.Show("整備ﾏﾆｭｱﾙ一覧Excelﾌｧｲﾙが設定されていません。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        If Len(Trim(txtInFileMM.Text)) = 0 Then
+            MessageBox.Show("整備ﾏﾆｭｱﾙ一覧Excelﾌｧｲﾙが設定されていません。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            txtInFileMM.Focus()
+            Exit Sub
+        Else
+            If System.IO.File.Exists(txtInFileMM.Text) = True Then
+                m_InFileMM = txtInFileMM.Text
+            Else
+                MessageBox.Show("指定された整備ﾏﾆｭｱﾙ一覧Excelﾌｧｲﾙは存在しません。確認してください。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 txtInFileMM.Focus()
                 Exit Sub
-            Else
-                If System.IO.File.Exists(txtInFileMM.Text) = True Then
-                    m_InFileMM = txtInFileMM.Text
-                Else
-                    MessageBox.Show("指定された整備ﾏﾆｭｱﾙ一覧Excelﾌｧｲﾙは存在しません。確認してください。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                    txtInFileMM.Focus()
-                    Exit Sub
-                End If
             End If
+        End If
 
-            If Len(Trim(txtOutFolder.Text)) = 0 Then
-                MessageBox.Show("出力先ﾌｫﾙﾀﾞが設定されていません。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        If Len(Trim(txtOutFolder.Text)) = 0 Then
+            MessageBox.Show("出力先ﾌｫﾙﾀﾞが設定されていません。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            txtOutFolder.Focus()
+            Exit Sub
+        Else
+            If System.IO.Directory.Exists(txtOutFolder.Text) = True Then
+                m_OutFolder = txtOutFolder.Text
+            Else
+                MessageBox.Show("指定された出力先ﾌｫﾙﾀﾞは存在しません。確認してください。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 txtOutFolder.Focus()
                 Exit Sub
-            Else
-                If System.IO.Directory.Exists(txtOutFolder.Text) = True Then
-                    m_OutFolder = txtOutFolder.Text
-                Else
-                    MessageBox.Show("指定された出力先ﾌｫﾙﾀﾞは存在しません。確認してください。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                    txtOutFolder.Focus()
-                    Exit Sub
-                End If
             End If
+        End If
 
+        Try
             ' The intermediate index XMLs are written here and the XSL templates are read from
             ' here, not from the output folder.
             mAppPath = System.Windows.Forms.Application.CommonAppDataPath
@@ -369,6 +366,10 @@ Partial Public Class frmCreateMainHTML
         Catch ex As Exception
             MessageBox.Show("ﾒｲﾝHTML作成処理で問題が発生しました。" & ex.Message, "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Finally
+            ' After a failed step the workbook opened for the series is still open.
+            If objApp IsNot Nothing Then objApp.DisplayAlerts = False
+            If objBook IsNot Nothing Then objBook.Close()
+            If objApp IsNot Nothing Then objApp.Application.Quit()
             Me.Cursor = Cursors.Default
             Me.ToolStripStatusLabel1.Text = ""
             Me.Refresh()
@@ -381,16 +382,13 @@ Partial Public Class frmCreateMainHTML
 
             rCode = ArrangeMessage(Errs, FErrs, EErrs, LArn)
 
-            ' With no model list given or saved there is no folder for the error list.
-            If m_InFile <> "" Then
-                ' 入力ﾌｧｲﾙのあるフォルダにエラーリストを作成
-                If System.IO.File.Exists(Path.GetDirectoryName(m_InFile) & "\Err.txt") = True Then
-                    ' The error list goes next to the model-list Excel file, not into the output
-                    ' folder. Any earlier Err.txt is replaced.
-                    System.IO.File.Delete(Path.GetDirectoryName(m_InFile) & "\Err.txt")
-                End If
-                rCode = AddTextFile1(Path.GetDirectoryName(m_InFile) & "\Err.txt", LArn, wMsg)
+            ' 入力ﾌｧｲﾙのあるフォルダにエラーリストを作成
+            If System.IO.File.Exists(Path.GetDirectoryName(m_InFile) & "\Err.txt") = True Then
+                ' The error list goes next to the model-list Excel file, not into the output
+                ' folder. Any earlier Err.txt is replaced.
+                System.IO.File.Delete(Path.GetDirectoryName(m_InFile) & "\Err.txt")
             End If
+            rCode = AddTextFile1(Path.GetDirectoryName(m_InFile) & "\Err.txt", LArn, wMsg)
 
             Me.txtInFile.Enabled = True
             Me.txtInFileMM.Enabled = True

@@ -159,7 +159,8 @@ Error_CreateFolder:
             Return 0
 
         Catch ex As Exception
-            ' Any exception becomes -1. The message is not recorded here.
+            ' Any exception is logged and becomes -1.
+            basJalvotec.AddMessage(basJalvotec.Errs, "0", 16, "CreateMainHTML:" & ex.Message & "処理を終了します。")
             Return -1
         Finally
             ' Set before Close so Excel does not stop on a save prompt.

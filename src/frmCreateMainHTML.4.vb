@@ -205,8 +205,8 @@ Partial Public Class frmCreateMainHTML
                     ' A new item is made only when column 1 differs from the previous row. Rows of
                     ' one category must therefore be adjacent; a category that reappears later is
                     ' added again.
-                    If .Cells(xlsLineNo, 1).Text <> wOld Then
-                        wOld = StrConv(.Cells(xlsLineNo, 1).Text, VbStrConv.Narrow)
+                    If StrConv(Trim(.Cells(xlsLineNo, 1).Text), VbStrConv.Narrow) <> wOld Then
+                        wOld = StrConv(Trim(.Cells(xlsLineNo, 1).Text), VbStrConv.Narrow)
                         ' Grows the array to Length + 1 slots so the new ID fits at index Length.
                         ' For example, Length 2 becomes slots 0 to 2, the ID goes in slot 2, and
                         ' Length becomes 3.
@@ -216,9 +216,9 @@ Partial Public Class frmCreateMainHTML
 
                         xmlNod = mInstanceIndex.CreateElement("CategoryItem")
                         attrCategoryId = mInstanceIndex.CreateAttribute("id_c")
-                        ' The id_c value is converted to narrow width and has spaces replaced by
-                        ' underscores.
-                        attrCategoryId.Value = Replace(StrConv(.Cells(xlsLineNo, 1).Text, VbStrConv.Narrow), " ", "_")
+                        ' The id_c value is converted to narrow width and upper case, as the
+                        ' ChapterItem id_c is, and has spaces replaced by underscores.
+                        attrCategoryId.Value = Replace(StrConv(Trim(.Cells(xlsLineNo, 1).Text), VbStrConv.Narrow Or VbStrConv.Uppercase), " ", "_")
                         xmlNod.Attributes.SetNamedItem(attrCategoryId)
                         attrCategoryId = mInstanceIndex.CreateAttribute("JP_CATEGORY")
                         attrCategoryId.Value = .Cells(xlsLineNo, 2).Text

@@ -97,7 +97,7 @@ Partial Public Class frmCreateMainHTML
                         End If
                         ' .Text is the cell's displayed text, so values follow the cell
                         ' formatting.
-                        wkC1 = .Cells(nRow, 1).Text
+                        wkC1 = Trim(.Cells(nRow, 1).Text)
                         EL_CHAPTER1 = mInstanceIndex.CreateElement("Chapter")
                         ATTR = mInstanceIndex.CreateAttribute("title")
                         ATTR.Value = .Cells(nRow, 2).Text
@@ -131,7 +131,7 @@ Partial Public Class frmCreateMainHTML
                             wkC2 = ""
                             wkC3 = ""
                         End If
-                        wkC2 = .Cells(nRow, 5).Text
+                        wkC2 = Trim(.Cells(nRow, 5).Text)
                         EL_CHAPTER2 = mInstanceIndex.CreateElement("Chapter")
                         ATTR = mInstanceIndex.CreateAttribute("title")
                         ATTR.Value = .Cells(nRow, 6).Text
@@ -155,7 +155,7 @@ Partial Public Class frmCreateMainHTML
                             wkC3 = ""
                         End If
 
-                        wkC3 = .Cells(nRow, 9).Text
+                        wkC3 = Trim(.Cells(nRow, 9).Text)
                         EL_CHAPTER3 = mInstanceIndex.CreateElement("Chapter")
                         ATTR = mInstanceIndex.CreateAttribute("title")
                         ' The level 3 title is the column 9 key itself in all three languages.
@@ -183,8 +183,8 @@ Partial Public Class frmCreateMainHTML
                         EL_CHAPTER4.Attributes.SetNamedItem(ATTR)
                         ATTR = mInstanceIndex.CreateAttribute("id_c")
                         ' Ids are upper-cased, e.g. "ab12" becomes "AB12". id_c comes from the
-                        ' untrimmed column 1 text.
-                        ATTR.Value = StrConv(.Cells(nRow, 1).Text, VbStrConv.Uppercase)
+                        ' trimmed column 1 text.
+                        ATTR.Value = StrConv(Trim(.Cells(nRow, 1).Text), VbStrConv.Uppercase)
                         EL_CHAPTER4.Attributes.SetNamedItem(ATTR)
                         ATTR = mInstanceIndex.CreateAttribute("id_b")
                         ATTR.Value = StrConv(.Cells(nRow, 21).Text, VbStrConv.Uppercase)
@@ -341,14 +341,13 @@ Partial Public Class frmCreateMainHTML
                 nRow = 2
                 wkC1 = ""
                 Do Until Len(Trim(.Cells(nRow, 1).Text)) = 0
-                    ' Unlike AddChapterNodes, this comparison and id_c use the raw untrimmed text,
-                    ' and id_c is not upper-cased. A value that reappears after a different one
-                    ' gets a second CategoryItem.
-                    If .Cells(nRow, 1).Text <> wkC1 Then
-                        wkC1 = .Cells(nRow, 1).Text
+                    ' Unlike AddChapterNodes, id_c is not upper-cased. A value that reappears
+                    ' after a different one gets a second CategoryItem.
+                    If Trim(.Cells(nRow, 1).Text) <> wkC1 Then
+                        wkC1 = Trim(.Cells(nRow, 1).Text)
                         elItem = mJalvotecMainIndex.CreateElement("CategoryItem")
                         ATTR = mJalvotecMainIndex.CreateAttribute("id_c")
-                        ATTR.Value = .Cells(nRow, 1).Text
+                        ATTR.Value = Trim(.Cells(nRow, 1).Text)
                         elItem.Attributes.SetNamedItem(ATTR)
                         ATTR = mJalvotecMainIndex.CreateAttribute("JP_CATEGORY")
                         ATTR.Value = .Cells(nRow, 2).Text

@@ -65,16 +65,17 @@ Partial Public Class frmCreateMainHTML
 
                         wcName = ""
                         wSeries = ""
+                        wModel = ""
 
                     End If
 
-                    wcName = mxlsSheet.Cells(i, 1).Text
+                    wcName = Trim(mxlsSheet.Cells(i, 1).Text)
 
                     ' The new category stays detached until the next category starts or the
                     ' sheet ends. Only then is it added to the document.
                     _currentCategoryNode = mJalvotecMainIndex.CreateElement("ProductCategory")
                     _newAttr = mJalvotecMainIndex.CreateAttribute("CategoryID")
-                    _newAttr.Value = mxlsSheet.Cells(i, 1).Text
+                    _newAttr.Value = wcName
                     _currentCategoryNode.Attributes.SetNamedItem(_newAttr)
                     _newAttr = mJalvotecMainIndex.CreateAttribute("title")
                     _newAttr.Value = mxlsSheet.Cells(i, 2).Text
@@ -117,7 +118,7 @@ Partial Public Class frmCreateMainHTML
                         wModel = ""
 
                     End If
-                    wSeries = mxlsSheet.Cells(i, 5).Text
+                    wSeries = Trim(mxlsSheet.Cells(i, 5).Text)
 
                     _currentSeriesNode = mJalvotecMainIndex.CreateElement("Series")
                     _newAttr = mJalvotecMainIndex.CreateAttribute("SeriesID")
@@ -154,7 +155,7 @@ Partial Public Class frmCreateMainHTML
                         wModel = ""
                     End If
 
-                    wModel = mxlsSheet.Cells(i, 9).Text
+                    wModel = Trim(mxlsSheet.Cells(i, 9).Text)
 
                     ' The model code in column 9 is used only to detect a change. MODEL
                     ' carries titles but no ID attribute.
@@ -193,7 +194,7 @@ Partial Public Class frmCreateMainHTML
 
                     _newAttr = mJalvotecMainIndex.CreateAttribute("id_c")
                     ' The category code is upper-cased, e.g. "ab1" becomes "AB1".
-                    _newAttr.Value = StrConv(mxlsSheet.Cells(i, 1).Text, VbStrConv.Uppercase)
+                    _newAttr.Value = StrConv(Trim(mxlsSheet.Cells(i, 1).Text), VbStrConv.Uppercase)
                     _currentChapterNode.Attributes.SetNamedItem(_newAttr)
                     _newAttr = mJalvotecMainIndex.CreateAttribute("JA_SNO")
                     _newAttr.Value = mxlsSheet.Cells(i, 15).Text
@@ -407,7 +408,7 @@ Partial Public Class frmCreateMainHTML
             CreateMainOHMHTML = 0
 
         Catch ex As Exception
-            ' No message is logged for an exception here, unlike in the per-sheet steps.
+            AddMessage(Errs, "0", 16, "CreateMainOHMHTML:" & ex.Message & "処理を終了します。")
             CreateMainOHMHTML = -1
             Exit Function
 

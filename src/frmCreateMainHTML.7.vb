@@ -134,13 +134,13 @@ Partial Public Class frmCreateMainHTML
                 ' A new item starts only when column A differs from the previous row. Consecutive
                 ' rows with the same ID give one item, but the same ID appearing again later gives
                 ' another.
-                If ws.Cells(i, 1).Text <> sSubject Then
+                If StrConv(Trim(ws.Cells(i, 1).Text), VbStrConv.Narrow, 0) <> sSubject Then
                     sSubject = ws.Cells(i, 1).Text
-                    sSubject = StrConv(ws.Cells(i, 1).Text, VbStrConv.Narrow, 0)
+                    sSubject = StrConv(Trim(ws.Cells(i, 1).Text), VbStrConv.Narrow, 0)
                     ncatitem = mJalvotecMainIndex.CreateElement("CategoryItem")
                     attrCat = mJalvotecMainIndex.CreateAttribute("id_c")
                     ' The ID gets an "O" suffix, so "A01" becomes "A01O".
-                    attrCat.Value = ws.Cells(i, 1).Text + "O"
+                    attrCat.Value = Trim(ws.Cells(i, 1).Text) + "O"
                     ncatitem.Attributes.SetNamedItem(attrCat)
                     attrCat = mJalvotecMainIndex.CreateAttribute("JP_CATEGORY")
                     attrCat.Value = ws.Cells(i, 2).Text
@@ -195,8 +195,8 @@ Partial Public Class frmCreateMainHTML
             i = 2
             sSubject = ""
             While Len(Trim(ws.Cells(i, 1).Text)) <> 0
-                If ws.Cells(i, 1).Text <> sSubject Then
-                    sSubject = StrConv(ws.Cells(i, 1).Text, VbStrConv.Narrow, 0)
+                If StrConv(Trim(ws.Cells(i, 1).Text), VbStrConv.Narrow, 0) <> sSubject Then
+                    sSubject = StrConv(Trim(ws.Cells(i, 1).Text), VbStrConv.Narrow, 0)
                     ' The array grows by one before storing at index Length, so Length always
                     ' counts the filled entries. With Length 0, Item(0) gets "A01O" and Length
                     ' becomes 1.
@@ -205,9 +205,10 @@ Partial Public Class frmCreateMainHTML
                     wCategories.Length = wCategories.Length + 1
                     ncatitem = mInstanceIndex.CreateElement("CategoryItem")
                     attrCat = mInstanceIndex.CreateAttribute("id_c")
-                    ' The ID is narrowed to half-width and its spaces become underscores before
-                    ' "O" is added. For example, "A 01" gives "A_01O".
-                    attrCat.Value = Replace(StrConv(ws.Cells(i, 1).Text, VbStrConv.Narrow, 0), " ", "_") + "O"
+                    ' The ID is narrowed to half-width and upper case, as the ChapterItem id_c is,
+                    ' and its spaces become underscores before "O" is added. For example, "a 01"
+                    ' gives "A_01O".
+                    attrCat.Value = Replace(StrConv(Trim(ws.Cells(i, 1).Text), VbStrConv.Narrow Or VbStrConv.Uppercase, 0), " ", "_") + "O"
                     ncatitem.Attributes.SetNamedItem(attrCat)
                     attrCat = mInstanceIndex.CreateAttribute("JP_CATEGORY")
                     attrCat.Value = ws.Cells(i, 2).Text

@@ -46,6 +46,9 @@ Partial Public Class frmCreateMainHTML
                         ' last Chapter is attached after the loop.
                         If Not xmlnew Is Nothing Then
                             If Not xmlChapterItem Is Nothing Then
+                                xmlatr = mInstanceIndex.CreateAttribute("JalvotecBookCnt")
+                                xmlatr.Value = CStr(cntr + 1)
+                                xmlnew.Attributes.SetNamedItem(xmlatr)
                                 xmlChapterItem = Nothing
                             End If
                             xmlnode = xmlChapter.AppendChild(xmlnew)
@@ -54,7 +57,7 @@ Partial Public Class frmCreateMainHTML
                             strChapterItem = ""
                         End If
 
-                        strChapter = .Cells(iCntr, 1).Text
+                        strChapter = Trim(.Cells(iCntr, 1).Text)
                         xmlnew = mInstanceIndex.CreateElement("Chapter")
                         xmlatr = mInstanceIndex.CreateAttribute("title")
                         xmlatr.Value = .Cells(iCntr, 2).Text
@@ -87,7 +90,7 @@ Partial Public Class frmCreateMainHTML
                         xmlatr = mInstanceIndex.CreateAttribute("id_c")
                         ' id_c is the uppercased column 1 code with "O" added, so "ab12" gives
                         ' "AB12O".
-                        xmlatr.Value = StrConv(.Cells(iCntr, 1).Text, VbStrConv.Uppercase) + "O"
+                        xmlatr.Value = StrConv(Trim(.Cells(iCntr, 1).Text), VbStrConv.Uppercase) + "O"
                         xmlChapterItem.Attributes.SetNamedItem(xmlatr)
                         xmlatr = mInstanceIndex.CreateAttribute("id_b")
                         xmlatr.Value = .Cells(iCntr, 9).Text
@@ -103,9 +106,8 @@ Partial Public Class frmCreateMainHTML
                     If Not xmlChapterItem Is Nothing Then
                         xmlatr = mInstanceIndex.CreateAttribute("JalvotecBookCnt")
                         ' The count is one more than the number of ChapterItem elements in the
-                        ' chapter, so 3 items give "4". It is set only on the last chapter, and
-                        ' only if that chapter has at least one item, because xmlChapterItem is
-                        ' cleared at each chapter change.
+                        ' chapter, so 3 items give "4". Each chapter gets it when it is closed, if
+                        ' it has at least one item.
                         xmlatr.Value = CStr(cntr + 1)
                         xmlnew.Attributes.SetNamedItem(xmlatr)
                         xmlChapterItem2 = xmlnew.AppendChild(xmlChapterItem)
@@ -216,11 +218,11 @@ Partial Public Class frmCreateMainHTML
                                 strChapterCode = ""
                             End If
 
-                            strChapter = .Cells(iCntr, 1).Text
+                            strChapter = Trim(.Cells(iCntr, 1).Text)
                             xmlnew = mJalvotecMainIndex.CreateElement("ProductCategory")
                             xmlatr = mJalvotecMainIndex.CreateAttribute("CategoryID")
                             ' Unlike id_c, the code keeps its case here, so "ab12" gives "ab12O".
-                            xmlatr.Value = .Cells(iCntr, 1).Text + "O"
+                            xmlatr.Value = strChapter + "O"
                             xmlnew.Attributes.SetNamedItem(xmlatr)
                             xmlatr = mJalvotecMainIndex.CreateAttribute("title")
                             xmlatr.Value = .Cells(iCntr, 2).Text
@@ -256,7 +258,8 @@ Partial Public Class frmCreateMainHTML
                                     xmlnew_x.Attributes.SetNamedItem(xmlatr)
                                 Case Else
                                     ' A row with any other suffix adds no JalvotecBookCode and is
-                                    ' not counted in iCounter.
+                                    ' not counted in iCounter; the last book added stays pending.
+                                    xmlnew_x = xmlnew.LastChild
                                     GoTo NextRow
                             End Select
                             xmlatr = mJalvotecMainIndex.CreateAttribute("title")
@@ -272,7 +275,7 @@ Partial Public Class frmCreateMainHTML
                             xmlatr = mJalvotecMainIndex.CreateAttribute("JalvotecBookID")
                             ' The book ID is the code without its language suffix, so "ABC123JA"
                             ' gives "ABC123".
-                            xmlatr.Value = Mid(.Cells(iCntr, 9).Text, 1, Len(Trim(.Cells(iCntr, 9).Text)) - 2)
+                            xmlatr.Value = Mid(Trim(.Cells(iCntr, 9).Text), 1, Len(Trim(.Cells(iCntr, 9).Text)) - 2)
                             xmlnew_x.Attributes.SetNamedItem(xmlatr)
                             xmlatr = mJalvotecMainIndex.CreateAttribute("id_b")
                             xmlatr.Value = .Cells(iCntr, 9).Text
@@ -294,9 +297,8 @@ NextRow:
                         xmlnode_x = xmlnew.AppendChild(xmlnew_x)
                         xmlnew_x = Nothing
                     End If
+                    xmlnode2 = xmlnode.AppendChild(xmlnew)
                 End If
-
-                xmlnode2 = xmlnode.AppendChild(xmlnew)
 
             End With
 
@@ -358,13 +360,14 @@ NextRow:
 
             Return (0)
         Catch ex As Exception
+            AddMessage(Errs, "0", 16, "CreateMainMMHTML:" & ex.Message & "処理を終了します。")
             Return (-1)
         Finally
             ' With alerts off, Close does not stop on a save prompt. Quit ends the Excel instance
-            ' started by CreateObject.
-            oXL.DisplayAlerts = False
-            oWorkbook.Close()
-            oXL.Application.Quit()
+            ' started by CreateObject, also when the workbook could not be opened.
+            If oXL IsNot Nothing Then oXL.DisplayAlerts = False
+            If oWorkbook IsNot Nothing Then oWorkbook.Close()
+            If oXL IsNot Nothing Then oXL.Application.Quit()
             oWorkbook = Nothing
             oXL = Nothing
         End Try

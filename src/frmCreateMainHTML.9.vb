@@ -146,18 +146,17 @@ Partial Public Class frmCreateMainHTML
                     ' A new CategoryItem starts only when the ID differs from the previous row, so
                     ' rows of one category must be contiguous. A category split into two blocks
                     ' yields two CategoryItem elements.
-                    If .cells(i, 1).Text <> wCtg Then
-                        wCtg = VB.StrConv(.cells(i, 1).Text, VbStrConv.Narrow)
+                    If VB.StrConv(Trim(.cells(i, 1).Text), VbStrConv.Narrow) <> wCtg Then
+                        wCtg = VB.StrConv(Trim(.cells(i, 1).Text), VbStrConv.Narrow)
                         'カテゴリー一覧表示に使用する配列に格納
                         ReDim Preserve wCategories.Item(wCategories.Length)
                         wCategories.Item(wCategories.Length) = wCtg & "M"
                         wCategories.Length = wCategories.Length + 1
                         subNode = mInstanceIndex.CreateElement("CategoryItem")
                         subNodeAttr = mInstanceIndex.CreateAttribute("id_c")
-                        ' Spaces become underscores and "MM" is appended, so "ENG" gives "ENGMM".
-                        ' This value is not uppercased, so it equals the ChapterItem id_c only for
-                        ' IDs without lowercase letters.
-                        subNodeAttr.Value = Replace(VB.StrConv(.cells(i, 1).Text, VbStrConv.Narrow), " ", "_") & "MM"
+                        ' Spaces become underscores, the ID is uppercased as the ChapterItem id_c is
+                        ' and "MM" is appended, so "eng" gives "ENGMM".
+                        subNodeAttr.Value = Replace(VB.StrConv(Trim(.cells(i, 1).Text), VbStrConv.Narrow Or VbStrConv.Uppercase), " ", "_") & "MM"
                         subNode.Attributes.SetNamedItem(subNodeAttr)
                         subNodeAttr = mInstanceIndex.CreateAttribute("JP_CATEGORY")
                         subNodeAttr.Value = .cells(i, 2).Text
@@ -236,6 +235,9 @@ Partial Public Class frmCreateMainHTML
                         ' Nothing, so nothing is appended.
                         If tmpNode2 IsNot Nothing Then
                             If tmpNode IsNot Nothing Then '&&1.2
+                                subNodeAttr = mInstanceIndex.CreateAttribute("JalvotecBookCnt")
+                                subNodeAttr.Value = wJalvotecBookCnt + 1
+                                tmpNode2.Attributes.SetNamedItem(subNodeAttr)
                                 tmpNode = Nothing
                             End If '&&1.2
                             subNode2 = subNode.AppendChild(tmpNode2) '&&1.2',1.2.2
@@ -243,7 +245,7 @@ Partial Public Class frmCreateMainHTML
                             wCtg = ""   'add ctg set
                             wBookName = ""  '&&1.0.6
                         End If
-                        wCtg = .cells(i, 1).Text '&&1.2
+                        wCtg = Trim(.cells(i, 1).Text) '&&1.2
                         tmpNode2 = mInstanceIndex.CreateElement("Chapter") '&&1.2
                         'JP_CHAPTER
                         subNodeAttr = mInstanceIndex.CreateAttribute("title") '&&1.2
@@ -287,7 +289,7 @@ Partial Public Class frmCreateMainHTML
                         'id_c
                         subNodeAttr = mInstanceIndex.CreateAttribute("id_c") '&&1.2+
                         ' The ID is uppercased and "MM" is appended, so "eng" gives "ENGMM".
-                        subNodeAttr.Value = VB.StrConv(.cells(i, 1).Text, VbStrConv.Uppercase) + "MM"   'add'&&1.0.6
+                        subNodeAttr.Value = VB.StrConv(Trim(.cells(i, 1).Text), VbStrConv.Uppercase) + "MM"   'add'&&1.0.6
                         tmpNode.Attributes.SetNamedItem(subNodeAttr) '&&1.2+
                         'id_b
                         subNodeAttr = mInstanceIndex.CreateAttribute("id_b") '&&1.0.6
@@ -301,9 +303,9 @@ Partial Public Class frmCreateMainHTML
                     i = i + 1 '&&1.2+
                 Loop '&&1.2
                 If tmpNode2 IsNot Nothing Then '&&1.2.2,1.0.4
-                    ' Only the final chapter gets JalvotecBookCnt, and only when it holds at least
-                    ' one ChapterItem. The value is the item count plus one, so three items give
-                    ' "4".
+                    ' Each chapter gets JalvotecBookCnt when it is closed, this last one here, and
+                    ' only when it holds at least one ChapterItem. The value is the item count plus
+                    ' one, so three items give "4".
                     If tmpNode IsNot Nothing Then '&&1.2.2,1.0.4
                         ' Add JalvotecBookCnt attribute to ChapterNode
                         subNodeAttr = mInstanceIndex.CreateAttribute("JalvotecBookCnt")

@@ -54,16 +54,17 @@ Public Class MainHTMLTests
     End Sub
 
     <Fact>
-    Public Sub BadCategoryIdsBlankColumnsAndAnEmptySheetAreLoggedWithTheirRows()
+    Public Sub BadCategoryIdsBlankColumnsAnEmptySheetAndAnUnreadableListAreLogged()
         Dim root = User.NewFolder()
         Directory.CreateDirectory(root & "/out")
         Dim blank = ModelRow("PUMP", "S1", "M100", "AB100")
         blank(2) = ""
         WriteWorkbook(root & "/models.xlsx", Sheet("Sheet1", ModelRow("head", "", "", ""), ModelRow("PU MP", "S1", "M100", "AB100"), ModelRow("PU$MP", "S1", "M100", "AB100"), blank))
         WriteWorkbook(root & "/oh.xlsx", Sheet("Sheet1", ManualRow("head", "")))
-        WriteWorkbook(root & "/mm.xlsx", Sheet("Sheet1", ManualRow("head", ""), ManualRow("PUMP", "MM01EN")))
+        File.WriteAllText(root & "/mm.xlsx", "not a workbook")
 
-        Create(root & "/models.xlsx", root & "/oh.xlsx", root & "/mm.xlsx", root & "/out")
+        Assert.Equal({"ﾒｲﾝHTML作成処理終了しました。"}, Create(root & "/models.xlsx", root & "/oh.xlsx", root & "/mm.xlsx", root & "/out"))
+        Assert.True(File.Exists(root & "/out/Instance@INDEX.xml"))
 
         Dim log = File.ReadAllText(root & "/Err.txt", Encoding.GetEncoding("Shift_JIS"))
         Assert.Contains("ｶﾃｺﾞﾘｰIDにｽﾍﾟｰｽが存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。2行目", log)
@@ -74,14 +75,40 @@ Public Class MainHTMLTests
     End Sub
 
     <Fact>
+    Public Sub PaddedCategoryCodesGroupAndANewCategoryMayRepeatTheLastModel()
+        Dim root = User.NewFolder()
+        Directory.CreateDirectory(root & "/out")
+        WriteWorkbook(root & "/models.xlsx", Sheet("Sheet1", ModelRow("head", "", "", ""), ModelRow("PUMP ", "S1", "M100", "AB100"),
+                                                   ModelRow("PUMP ", "S1", "M100", "AB101"), ModelRow("FAN", "S1", "M100", "AB200")))
+        WriteWorkbook(root & "/oh.xlsx", Sheet("Sheet1", ManualRow("head", ""), ManualRow("PUMP", "OH01JA")))
+        WriteWorkbook(root & "/mm.xlsx", Sheet("Sheet1", ManualRow("head", ""), ManualRow("eng ", "MM01JA"), ManualRow("eng ", "MM02FR"), ManualRow("pmp", "MM03EN")))
+
+        Assert.Equal({"ﾒｲﾝHTML作成処理終了しました。"}, Create(root & "/models.xlsx", root & "/oh.xlsx", root & "/mm.xlsx", root & "/out"))
+
+        Dim main As New Xml.XmlDocument
+        main.Load(User.AppData & "/JalvotecMainINDEX.xml")
+        Assert.Equal(2, main.SelectNodes("/BOOK/ProductCategory[@CategoryID='PUMP']/Series/MODEL/BookCode").Count)
+        Assert.Contains("<a href=""AB200/"">", File.ReadAllText(root & "/out/JA_FAN_S1.html"))
+        Dim mm As New Xml.XmlDocument
+        mm.Load(User.AppData & "/JalvotecMMMainINDEX.xml")
+        Assert.Equal(0, mm.SelectNodes("//JalvotecBookCode[not(@LANG)]").Count)
+        Dim instance As New Xml.XmlDocument
+        instance.Load(root & "/out/Instance@INDEX.xml")
+        Dim manuals = instance.SelectNodes("/BOOK/Section[@en_title='Service Manual']/Chapter").Cast(Of Xml.XmlElement)()
+        Assert.Equal({"3", "2"}, manuals.Select(Function(chapter) chapter.GetAttribute("JalvotecBookCnt")))
+        For Each item In manuals.SelectMany(Function(chapter) chapter.ChildNodes.Cast(Of Xml.XmlElement)())
+            Assert.Equal(1, instance.SelectNodes("/BOOK/Category/CategoryItem[@id_c='" & item.GetAttribute("id_c") & "']").Count)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub AnEmptyOrMissingInputIsRefused()
         File.Delete(AftamaINIFile)
-        Assert.Equal({"機種一覧Excelﾌｧｲﾙが設定されていません。", "ﾒｲﾝHTML作成処理終了しました。"}, Create("", "", "", ""))
+        Assert.Equal({"機種一覧Excelﾌｧｲﾙが設定されていません。"}, Create("", "", "", ""))
 
         Dim root = User.NewFolder()
         WriteWorkbook(root & "/models.xlsx", Sheet("Sheet1", ModelRow("head", "", "", "")))
-        Assert.Equal({"指定された分解要領書一覧Excelﾌｧｲﾙは存在しません。確認してください。", "ﾒｲﾝHTML作成処理終了しました。"},
-                     Create(root & "/models.xlsx", root & "/none.xlsx", "", ""))
-        Assert.True(File.Exists(root & "/Err.txt"))
+        Assert.Equal({"指定された分解要領書一覧Excelﾌｧｲﾙは存在しません。確認してください。"}, Create(root & "/models.xlsx", root & "/none.xlsx", "", ""))
+        Assert.False(File.Exists(root & "/Err.txt"))
     End Sub
 End Class
