@@ -141,56 +141,52 @@ Public Class frmCreateNewsIndex
         Dim wLocalAppFolder As String
         Dim wErrMsg As String
 
-        ' Every Exit Sub in the checks below still runs the Finally block, so Err.txt is rewritten
-        ' beside the m_InFile kept from loading or the last run, and the completion message is
-        ' shown, even when a check stops the run.
-        Try
+        If (Len(Trim(txtInFile.Text)) = 0) Then
+            MessageBox.Show( _
+                "ﾆｭｰｽ一覧Excelﾌｧｲﾙが設定されていません。", _
+                "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            txtInFile.Focus()
+            Exit Sub
+        Else
+            If System.IO.File.Exists( _
+                (txtInFile.Text)) Then
 
-            If (Len(Trim(txtInFile.Text)) = 0) Then
+                m_InFile = txtInFile.Text
+
+            Else
                 MessageBox.Show( _
-                    "ﾆｭｰｽ一覧Excelﾌｧｲﾙが設定されていません。", _
-                    "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                "指定されたﾆｭｰｽ一覧Excelﾌｧｲﾙは存在しません。確認してください。", _
+                "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 txtInFile.Focus()
                 Exit Sub
-            Else
-                If System.IO.File.Exists( _
-                    (txtInFile.Text)) Then
-
-                    m_InFile = txtInFile.Text
-
-                Else
-                    MessageBox.Show( _
-                    "指定されたﾆｭｰｽ一覧Excelﾌｧｲﾙは存在しません。確認してください。", _
-                    "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                    txtInFile.Focus()
-                    Exit Sub
-                End If
             End If
+        End If
 
-            If (Len(Trim(txtOutFolder.Text)) = 0) Then
+        If (Len(Trim(txtOutFolder.Text)) = 0) Then
+            MessageBox.Show( _
+                "出力先ﾌｫﾙﾀﾞが設定されていません。", _
+                "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            txtOutFolder.Focus()
+            Exit Sub
+        Else
+
+            If System.IO.Directory.Exists( _
+                (txtOutFolder.Text)) Then
+
+                m_OutFolder = txtOutFolder.Text
+            Else
                 MessageBox.Show( _
-                    "出力先ﾌｫﾙﾀﾞが設定されていません。", _
-                    "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                "指定された出力先ﾌｫﾙﾀﾞは存在しません。確認してください。", _
+                "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 txtOutFolder.Focus()
                 Exit Sub
-            Else
-
-                If System.IO.Directory.Exists( _
-                    (txtOutFolder.Text)) Then
-
-                    m_OutFolder = txtOutFolder.Text
-                Else
-                    MessageBox.Show( _
-                    "指定された出力先ﾌｫﾙﾀﾞは存在しません。確認してください。", _
-                    "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                    txtOutFolder.Focus()
-                    Exit Sub
-
-                End If
 
             End If
 
+        End If
 
+
+        Try
             '最後に入力された設定値をiniファイルに記録する
             clsAftamaini.NEWSINDEXHTMLINFILE = txtInFile.Text
             clsAftamaini.NEWSINDEXHTMLOUTFOLDER = txtOutFolder.Text
@@ -365,22 +361,19 @@ Public Class frmCreateNewsIndex
 
             retval = ArrangeMessage(Errs, FErrs, EErrs, xlsMsgs)
 
-            ' With no news list given or saved there is no folder for Err.txt.
-            If m_InFile <> "" Then
-                xlsMsg = System.IO.Path.GetDirectoryName(m_InFile)
+            xlsMsg = System.IO.Path.GetDirectoryName(m_InFile)
 
-                ' Err.txt sits in the input workbook's folder and is deleted first, so it holds only
-                ' this run's lines.
-                If System.IO.File.Exists( _
-                    xlsMsg & "\Err.txt") Then
+            ' Err.txt sits in the input workbook's folder and is deleted first, so it holds only
+            ' this run's lines.
+            If System.IO.File.Exists( _
+                xlsMsg & "\Err.txt") Then
 
-                    System.IO.File.Delete( _
-                        xlsMsg & "\Err.txt")
+                System.IO.File.Delete( _
+                    xlsMsg & "\Err.txt")
 
-                End If
-
-                retval = AddTextFile1(xlsMsg & "\Err.txt", xlsMsgs, wErrMsg)
             End If
+
+            retval = AddTextFile1(xlsMsg & "\Err.txt", xlsMsgs, wErrMsg)
 
             txtInFile.Enabled = True
             txtOutFolder.Enabled = True
@@ -631,9 +624,9 @@ L0:
 
                 While Len(Trim(.Cells(wRow, 2).Text)) <> 0
 
-                    If .Cells(wRow, 2).Text <> w1Category Then
+                    If Trim(.Cells(wRow, 2).Text) <> w1Category Then
 
-                        w1Category = .Cells(wRow, 2).Text
+                        w1Category = Trim(.Cells(wRow, 2).Text)
 
                         'カテゴリｰを追加
                         ReDim Preserve wCategories.Item(wCategories.Length)
@@ -645,7 +638,7 @@ L0:
                         wXMLNode = mInstanceIndex.CreateElement("CategoryItem")
 
                         wXMLAttribute = mInstanceIndex.CreateAttribute("id_c")
-                        wXMLAttribute.Value = .Cells(wRow, 2).Text
+                        wXMLAttribute.Value = w1Category
                         wXMLNode.Attributes.SetNamedItem(wXMLAttribute)
 
                         wXMLAttribute = mInstanceIndex.CreateAttribute("JP_CATEGORY")

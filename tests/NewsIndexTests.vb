@@ -14,7 +14,8 @@ Public Class NewsIndexTests
     End Function
 
     Private Shared Function News(code As String, category As String, id As String, day As String) As String()
-        Return {code, category, category & "の記事", category & " news", category & "新闻", id, "f" & id, "題" & id, "title " & id, "标题" & id, day}
+        Dim name = category.Trim()
+        Return {code, category, name & "の記事", name & " news", name & "新闻", id, "f" & id, "題" & id, "title " & id, "标题" & id, day}
     End Function
 
     <Fact>
@@ -22,8 +23,8 @@ Public Class NewsIndexTests
         Dim root = User.NewFolder()
         Directory.CreateDirectory(root & "/out")
         WriteWorkbook(root & "/news.xlsx", Sheet("Sheet1", News("CODE", "CAT", "ID", "DATE"),
-                      News("2", "PART", "N3", "2026/03/01"), News("1", "TOOL", "N1", "2026/01/01"),
-                      News("1", "TOOL", "N2", "2026/02/01"), News("2", "PART", "N4", "2026/04/01")))
+                      News("2", "PART ", "N3", "2026/03/01"), News("1", "TOOL", "N1", "2026/01/01"),
+                      News("1", "TOOL", "N2", "2026/02/01"), News("2", "PART ", "N4", "2026/04/01")))
 
         Assert.Equal({"ﾆｭｰｽ目次HTML作成処理終了しました。"}, Create(root & "/news.xlsx", root & "/out"))
 
@@ -47,9 +48,10 @@ Public Class NewsIndexTests
         Assert.StartsWith("ﾆｭｰｽ目次HTML作成処理で問題が発生しました。", Create(root & "/news.xlsx", root & "/out")(0))
         Assert.True(File.Exists(root & "/Err.txt"))
 
-        Assert.Equal({"指定されたﾆｭｰｽ一覧Excelﾌｧｲﾙは存在しません。確認してください。", "ﾆｭｰｽ目次HTML作成処理終了しました。"},
-                     Create(root & "/none.xlsx", root & "/out"))
+        File.Delete(root & "/Err.txt")
+        Assert.Equal({"指定されたﾆｭｰｽ一覧Excelﾌｧｲﾙは存在しません。確認してください。"}, Create(root & "/none.xlsx", root & "/out"))
+        Assert.False(File.Exists(root & "/Err.txt"))
         File.Delete(AftamaINIFile)
-        Assert.Equal({"ﾆｭｰｽ一覧Excelﾌｧｲﾙが設定されていません。", "ﾆｭｰｽ目次HTML作成処理終了しました。"}, Create("", ""))
+        Assert.Equal({"ﾆｭｰｽ一覧Excelﾌｧｲﾙが設定されていません。"}, Create("", ""))
     End Sub
 End Class
