@@ -560,7 +560,7 @@ Public Class frmJalvotec
                     FilterdFiles = Directory.GetFiles(StartFolder & "\" & sBooks(iJobID) & "\DerivedBooks", "*.csv", SearchOption.TopDirectoryOnly)
                     For fileIndex = 0 To FilterdFiles.Length - 1
                         iRet = CreateReferenceBook(FilterdFiles(fileIndex))
-                        If (m_OutReferenceBook_cnt > 0) Then
+                        If (iRet = 0) And (m_OutReferenceBook_cnt > 0) Then
                             sw = New StreamWriter(DestFolder & "\" & sBooks(iJobID) & "\TOC\Derived_" & CStr(fileIndex + 1) & ".TXT")
                             For idata = 0 To m_OutReferenceBook_cnt - 1
                                 sw.WriteLine(m_OutReferenceBook_Recs(idata))
@@ -1217,6 +1217,9 @@ lblEnd:
 
         Catch ex As Exception
             Call AddMessage(Errs, "0", 16, "部品表ﾚｺｰﾄﾞ作成中にｴﾗｰが発生しました。" & ex.Message)
+        Finally
+            ' A workbook that failed to open still leaves its Excel instance running.
+            If xlApp IsNot Nothing Then xlApp.Application.Quit()
         End Try
     End Sub
 
@@ -1454,12 +1457,13 @@ lblEnd:
     ''' </summary>
     Public Function getMappingCSVData(ByVal strFile As String) As Integer
         Dim iValue As Long
+        Dim parser As Microsoft.VisualBasic.FileIO.TextFieldParser
 
         Try
             Dim wList As New ArrayList()
             Dim FILENAME As String = strFile
 
-            Dim parser As New Microsoft.VisualBasic.FileIO.TextFieldParser(FILENAME, System.Text.Encoding.GetEncoding(932))
+            parser = New Microsoft.VisualBasic.FileIO.TextFieldParser(FILENAME, System.Text.Encoding.GetEncoding(932))
             '区切り文字はコンマ
             parser.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited
             parser.Delimiters = New String() {","}
@@ -1488,6 +1492,7 @@ lblEnd:
 
             Return -1
         Finally
+            If parser IsNot Nothing Then parser.Close()
         End Try
     End Function
 
@@ -1497,12 +1502,13 @@ lblEnd:
     ''' </summary>
     Public Function getChapterCSVData(ByVal strFile As String) As Integer
         Dim iValue As Long
+        Dim parser As Microsoft.VisualBasic.FileIO.TextFieldParser
 
         Try
             Dim wList As New ArrayList()
             Dim FILENAME As String = strFile
 
-            Dim parser As New Microsoft.VisualBasic.FileIO.TextFieldParser(FILENAME, System.Text.Encoding.UTF8)
+            parser = New Microsoft.VisualBasic.FileIO.TextFieldParser(FILENAME, System.Text.Encoding.UTF8)
             '区切り文字はコンマ
             parser.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited
             parser.Delimiters = New String() {","}
@@ -1531,6 +1537,7 @@ lblEnd:
 
             Return -1
         Finally
+            If parser IsNot Nothing Then parser.Close()
         End Try
     End Function
 
@@ -1539,11 +1546,12 @@ lblEnd:
     ''' </summary>
     Public Function getUnitCSVData(ByVal strFile As String) As Integer
         Dim iValue As Long
+        Dim parser As Microsoft.VisualBasic.FileIO.TextFieldParser
 
         Try
             Dim wList As New ArrayList()
             Dim FILENAME As String = strFile
-            Dim parser As New Microsoft.VisualBasic.FileIO.TextFieldParser(FILENAME, System.Text.Encoding.GetEncoding(932))
+            parser = New Microsoft.VisualBasic.FileIO.TextFieldParser(FILENAME, System.Text.Encoding.GetEncoding(932))
             '区切り文字はコンマ
             parser.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited
             parser.Delimiters = New String() {","}
@@ -1571,6 +1579,7 @@ lblEnd:
         Catch ex As Exception
             Return -1
         Finally
+            If parser IsNot Nothing Then parser.Close()
         End Try
     End Function
 
@@ -1581,13 +1590,14 @@ lblEnd:
     ''' </summary>
     Public Function getPLCSVData(ByVal strFile As String) As Integer
         Dim iValue As Long
+        Dim parser As Microsoft.VisualBasic.FileIO.TextFieldParser
         Dim iRecCnt As Long
 
         Try
             Dim wList As New ArrayList()
             Dim FILENAME As String = strFile
 
-            Dim parser As New Microsoft.VisualBasic.FileIO.TextFieldParser(FILENAME, System.Text.Encoding.UTF8)
+            parser = New Microsoft.VisualBasic.FileIO.TextFieldParser(FILENAME, System.Text.Encoding.UTF8)
             '区切り文字はコンマ
             parser.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited
             parser.Delimiters = New String() {","}
@@ -1619,6 +1629,7 @@ lblEnd:
         Catch ex As Exception
             Return -1
         Finally
+            If parser IsNot Nothing Then parser.Close()
         End Try
     End Function
 
@@ -1627,13 +1638,14 @@ lblEnd:
     ''' </summary>
     Public Function getDerivedBooksCSVData(ByVal strFile As String) As Integer
         Dim iRecCnt As Long
+        Dim parser As Microsoft.VisualBasic.FileIO.TextFieldParser
 
         Try
             m_DerivedBooksCSV_cnt = 0
             Dim wList As New ArrayList()
             Dim FILENAME As String = strFile
             '
-            Dim parser As New Microsoft.VisualBasic.FileIO.TextFieldParser(FILENAME, System.Text.Encoding.UTF8)
+            parser = New Microsoft.VisualBasic.FileIO.TextFieldParser(FILENAME, System.Text.Encoding.UTF8)
             '区切り文字はコンマ
             parser.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited
             parser.Delimiters = New String() {","}
@@ -1661,6 +1673,7 @@ lblEnd:
         Catch ex As Exception
             Return -1
         Finally
+            If parser IsNot Nothing Then parser.Close()
         End Try
     End Function
 

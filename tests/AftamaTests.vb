@@ -91,7 +91,7 @@ Public Class AftamaTests
     End Sub
 
     <Fact>
-    Public Sub MissingMappingFileAFolderWithoutCSVAndAnEmptyChapterFileAreLogged()
+    Public Sub MissingMappingFileAFolderWithoutCSVAndEmptyChapterOrDerivedFilesAreLogged()
         Dim root = MakeInputs()
         File.Delete(root & "/map.csv")
         Convert(root, root & "/PL/BOOK1")
@@ -107,5 +107,13 @@ Public Class AftamaTests
         Convert(root, root & "/PL/BOOK1")
         Assert.Contains("章節定義ﾌｧｲﾙにﾚｺｰﾄﾞがありませんでした。処理を中止します。", File.ReadAllText(root & "/SRC/Err.txt", ShiftJIS))
         Assert.False(File.Exists(root & "/SRC/BOOK1/TOC/INDEX.TXT"))
+
+        root = MakeInputs()
+        Convert(root, root & "/PL/BOOK1")
+        File.Delete(root & "/PL/BOOK1/DerivedBooks/D1.csv")
+        File.WriteAllLines(root & "/PL/BOOK1/DerivedBooks/D2.csv", {"DB2,t1,t2,t3,t4,t5"})
+        Convert(root, root & "/PL/BOOK1")
+        Assert.Contains("仕様違い目次ファイルにブック関連データ以外のレコードがありませんでした。", File.ReadAllText(root & "/SRC/Err.txt", ShiftJIS))
+        Assert.Empty(Directory.GetFiles(root & "/SRC/BOOK1/TOC", "Derived_*"))
     End Sub
 End Class
