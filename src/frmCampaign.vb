@@ -235,7 +235,7 @@ Public Class frmCampaign
                     w_todoufukenCD = IndexSheet.Cells(1, 1).text
 
                     ' Rejects names that would leave the source folder, such as "..\x". The
-                    ' exception goes to Catch, which logs only a generic error.
+                    ' exception goes to Catch, which logs it.
                     If Not IsInsideFolder(m_CampaignSRC, m_CampaignSRC & "\" & w_todoufukenCD) Then
                         Throw New System.IO.IOException("INDEXｼｰﾄのﾌｫﾙﾀﾞ名が不正です。")
                     End If
@@ -379,7 +379,7 @@ JMPPL_OUT:
                 Call Addmsg("情報:" & vbTab & "ｴﾗｰはありませんでした。")
             End If
         Catch ex As System.Exception
-            Call Addmsg("ｴﾗｰ:" & vbTab & "aftama変換処理中にｴﾗｰが発生しました。")
+            Call Addmsg("ｴﾗｰ:" & vbTab & "aftama変換処理中にｴﾗｰが発生しました。" & ex.Message)
             iRet = 99
         Finally
             ' Fields are set to Nothing so that a later run starts without references to a closed
@@ -388,6 +388,8 @@ JMPPL_OUT:
                 CBook.Close()
                 CBook = Nothing
             End If
+            IndexSheet = Nothing
+            PLSheet = Nothing
 
             If Not (oXlsApp Is Nothing) Then
                 oXlsApp.Application.DisplayAlerts = True
@@ -454,10 +456,16 @@ JMPPL_OUT:
         ' A separator is appended so that a sibling such as "C:\srcX\a" does not match base
         ' "C:\src". A target equal to the base itself, without a trailing separator, fails the
         ' check.
-        Dim w_base As String = Path.GetFullPath(baseDir).TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar) & Path.DirectorySeparatorChar
-        Dim w_target As String = Path.GetFullPath(target)
-        ' The comparison ignores case, matching Windows path comparison.
-        Return w_target.StartsWith(w_base, StringComparison.OrdinalIgnoreCase)
+        ' A path that cannot be resolved, such as one with characters invalid in a file name, is
+        ' not inside.
+        Try
+            Dim w_base As String = Path.GetFullPath(baseDir).TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar) & Path.DirectorySeparatorChar
+            Dim w_target As String = Path.GetFullPath(target)
+            ' The comparison ignores case, matching Windows path comparison.
+            Return w_target.StartsWith(w_base, StringComparison.OrdinalIgnoreCase)
+        Catch ex As Exception
+            Return False
+        End Try
     End Function
 
     ''' <summary>

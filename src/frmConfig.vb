@@ -199,6 +199,12 @@ Public Class frmConfig
         Dim icnt As Integer
         Dim sValue As String
 
+        ' Returning here leaves the dialog open and changes no setting, so the user can pick a
+        ' folder and press OK again.
+        If chkPDF.Checked = True And txtPDFFolder.Text.Trim = "" Then
+            MessageBox.Show("PDFﾌｧｲﾙ保存ﾌｫﾙﾀﾞが設定されていません。設定してください。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Exit Sub
+        End If
         clsAftamaini.MAPPINGFILE = txtMappingFile.Text.Trim
         clsAftamaini.ILLUSTFOLDER = txtIllustFolder.Text.Trim
 
@@ -221,13 +227,7 @@ Public Class frmConfig
         Next
         clsAftamaini.PDFFOLDER = sValue
 
-        ' Returning here leaves the dialog open and skips writing the INI file, so the user can
-        ' pick a folder and press OK again.
         If chkPDF.Checked = True Then
-            If txtPDFFolder.Text.Trim = "" Then
-                MessageBox.Show("PDFﾌｧｲﾙ保存ﾌｫﾙﾀﾞが設定されていません。設定してください。", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                Exit Sub
-            End If
             clsAftamaini.CHKPDF = "Y"
         Else
             clsAftamaini.CHKPDF = "N"

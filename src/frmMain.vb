@@ -94,7 +94,10 @@ Public Class frmMain
             ' フォーム クローズ
             Me.Close()
 
-        Catch
+        Catch ex As Exception
+            ' The settings could not be saved; the user is told and the program still ends.
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "ｴﾗｰ")
+            Me.Close()
         End Try
     End Sub
 
