@@ -330,7 +330,7 @@ Class aftamaini
     ''' new values.
     ''' </summary>
     Public Function LoadINIFile() As Integer
-        On Error GoTo ERROR_Renamed
+        On Error GoTo ErrorHandler
         Dim Tmp As String
         Dim R As Integer
 
@@ -378,7 +378,7 @@ Class aftamaini
         wCHKPDF = GetAftamaINI(INIFile, "JALVOTEC", "KATOCHKPDF", "")
         wPDFFOLDER2 = GetAftamaINI(INIFile, "JALVOTEC", "KATOPDFFOLDER2", "")
         Exit Function
-ERROR_Renamed:
+ErrorHandler:
         If Err.Number Then
             LoadINIFile = Err.Number
             Err.Clear()
@@ -390,7 +390,7 @@ ERROR_Renamed:
     ''' each write succeeded.
     ''' </summary>
     Public Function UpdateINIFile() As Integer
-        On Error GoTo ERROR_Renamed
+        On Error GoTo ErrorHandler
         Dim Tmp As String
         Dim R As Integer
 
@@ -423,7 +423,7 @@ ERROR_Renamed:
         SetAftamaINI(INIFile, "JALVOTEC", "KATOCHKPDF", wCHKPDF)
         SetAftamaINI(INIFile, "JALVOTEC", "KATOPDFFOLDER2", wPDFFOLDER2)
         Exit Function
-ERROR_Renamed:
+ErrorHandler:
         If Err.Number Then
             UpdateINIFile = Err.Number
             Err.Clear()

@@ -34,8 +34,8 @@ Module basCommon
     End Structure
 
     Public Structure RecList
-        Dim FileMame As String
-        Dim Recs_Renamed() As String
+        Dim FileName As String
+        Dim Recs() As String
         Dim Length As Integer
     End Structure
 
@@ -458,20 +458,20 @@ L0:
 
     Public Sub GetTempDir(ByRef strPathName As String)
         Dim L As Integer
-        Const Max_path1 As Integer = 260
-        strPathName = New String(vbNullChar, Max_path1)
-        L = GetTempPath(Max_path1, strPathName)
+        Const MAX_PATH As Integer = 260
+        strPathName = New String(vbNullChar, MAX_PATH)
+        L = GetTempPath(MAX_PATH, strPathName)
         strPathName = Left(strPathName, L)
     End Sub
 
     Public Sub GetTempFile(ByRef strPathName As String, ByRef strTempFileName As String)
         Dim L As Integer
-        Const Max_path2 As Integer = 260
-        strPathName = New String(vbNullChar, Max_path2)
-        L = GetTempPath(Max_path2, strPathName)
+        Const MAX_PATH As Integer = 260
+        strPathName = New String(vbNullChar, MAX_PATH)
+        L = GetTempPath(MAX_PATH, strPathName)
         strPathName = Left(strPathName, L)
 
-        strTempFileName = New String(vbNullChar, Max_path2)
+        strTempFileName = New String(vbNullChar, MAX_PATH)
         L = GetTempFileName(strPathName, "TIP", 0, strTempFileName)
         strTempFileName = Left(strTempFileName, InStr(strTempFileName, vbNullChar) - 1)
     End Sub
@@ -604,7 +604,7 @@ L0:
         On Error GoTo L0
 
         With GetFileRecs2
-            .FileMame = FileName
+            .FileName = FileName
             .Length = 0
         End With
 
@@ -614,9 +614,9 @@ L0:
         fs = CreateObject("Scripting.FileSystemObject")
         newTextFile = fs.OpenTextFile(FileName)
         Do While Not newTextFile.AtEndOfStream
-            ReDim Preserve GetFileRecs2.Recs_Renamed(GetFileRecs2.Length)
+            ReDim Preserve GetFileRecs2.Recs(GetFileRecs2.Length)
 
-            GetFileRecs2.Recs_Renamed(GetFileRecs2.Length) = newTextFile.ReadLine()
+            GetFileRecs2.Recs(GetFileRecs2.Length) = newTextFile.ReadLine()
             GetFileRecs2.Length += 1
         Loop
 

@@ -139,12 +139,12 @@ Module basJalvotec
         Dim EN_DATA() As String
         Dim ZH_DATA() As String
     End Structure
-    Public Structure OMHPageInfo
+    Public Structure OHMPageInfo
         Dim BookID As String
         Dim PDF As String
     End Structure
-    Public Structure OMHPages
-        Dim OMHPage() As OMHPageInfo
+    Public Structure OHMPages
+        Dim OHMPage() As OHMPageInfo
         Dim Length As Integer
     End Structure
 
@@ -154,7 +154,7 @@ Module basJalvotec
         Dim BookID As String
         Dim LinkModel As String
         Dim BookTitle As String
-        Dim Langueage As String
+        Dim Language As String
     End Structure
     '#####ADD Start 2019/09/25
     Structure LanguageData
@@ -365,7 +365,7 @@ L0:     'Errからエラー取得
     End Sub
     ''' <summary>
     ''' Splits the file name without its extension on "_". For "AB12EN_M100_Title.xlsx": BookID
-    ''' "AB12EN", LinkModel "M100", BookTitle "Title", Langueage "EN" (the last two characters of
+    ''' "AB12EN", LinkModel "M100", BookTitle "Title", Language "EN" (the last two characters of
     ''' BookID). Fewer than three parts leaves every field empty. Parts after the third are dropped,
     ''' so a title containing "_" is cut short.
     ''' </summary>
@@ -376,14 +376,14 @@ L0:     'Errからエラー取得
         If UBound(StrArray) < 2 Then
             GetBookInfoFromOHMExcelFile.BookID = ""
             GetBookInfoFromOHMExcelFile.BookTitle = ""
-            GetBookInfoFromOHMExcelFile.Langueage = ""
+            GetBookInfoFromOHMExcelFile.Language = ""
             GetBookInfoFromOHMExcelFile.LinkModel = ""
             Exit Function
         End If
 
         GetBookInfoFromOHMExcelFile.BookID = StrArray(0)
         GetBookInfoFromOHMExcelFile.BookTitle = StrArray(2)
-        GetBookInfoFromOHMExcelFile.Langueage = Right(StrArray(0), 2)
+        GetBookInfoFromOHMExcelFile.Language = Right(StrArray(0), 2)
         GetBookInfoFromOHMExcelFile.LinkModel = StrArray(1)
     End Function
 

@@ -131,7 +131,7 @@ Public Class frmCampaign
 
         Dim w_pl As Integer
         Dim w_line As Integer
-        Dim w_Flg As Integer
+        Dim w_idx As Integer
         Dim w_OutFlg As Boolean
 
         Dim swIndex_Out As System.IO.StreamWriter
@@ -140,7 +140,7 @@ Public Class frmCampaign
         Dim w_arg() As String
 
         Dim dthTime As Date
-        Dim ExcelSheetFlg As Boolean
+        Dim IndexSheetFlg As Boolean
         Dim PLSheetFlg As Boolean
 
         Dim TheEncoding As Encoding
@@ -190,21 +190,21 @@ Public Class frmCampaign
             Me.Refresh()
             CBook = oXlsApp.Workbooks.Open(m_CAMPAIGNFILE)
 
-            ExcelSheetFlg = False
+            IndexSheetFlg = False
             PLSheetFlg = False
             ' The sheet names must be exactly INDEX and PL. The loop stops once both are found.
             For Each wSheet In CBook.Worksheets
                 If wSheet.Name = "INDEX" Then
-                    ExcelSheetFlg = True
+                    IndexSheetFlg = True
                 ElseIf wSheet.Name = "PL" Then
                     PLSheetFlg = True
                 End If
-                If ExcelSheetFlg And PLSheetFlg Then
+                If IndexSheetFlg And PLSheetFlg Then
                     Exit For
                 End If
             Next
 
-            If Not (ExcelSheetFlg) Then
+            If Not (IndexSheetFlg) Then
                 Call Addmsg("ｴﾗｰ:" & vbTab & "ｷｬﾝﾍﾟｰﾝExcelﾌﾞｯｸﾌｧｲﾙに INDEXｼｰﾄ がありませんでした。")
                 iRet = 99
             End If
@@ -216,7 +216,7 @@ Public Class frmCampaign
 
             ' Item and index files are UTF-8 without a BOM, while Err.txt is written in Shift_JIS.
             TheEncoding = New System.Text.UTF8Encoding(False)
-            If ExcelSheetFlg And PLSheetFlg Then
+            If IndexSheetFlg And PLSheetFlg Then
                 IndexSheet = CBook.Worksheets("INDEX")
                 PLSheet = CBook.Worksheets("PL")
 
@@ -317,8 +317,8 @@ Public Class frmCampaign
 
                                     ' Columns A to AD, so each PL line has 30 fields separated by
                                     ' 29 tabs.
-                                    For w_Flg = 2 To 30
-                                        m_OutPL_Rec(m_OutPL_cnt - 1) = m_OutPL_Rec(m_OutPL_cnt - 1) & vbTab & PLSheet.Cells(w_line, w_Flg).text
+                                    For w_idx = 2 To 30
+                                        m_OutPL_Rec(m_OutPL_cnt - 1) = m_OutPL_Rec(m_OutPL_cnt - 1) & vbTab & PLSheet.Cells(w_line, w_idx).text
                                     Next
                                 End If
                             Else
@@ -342,8 +342,8 @@ JMPPL_OUT:
                             If IsInsideFolder(m_CampaignSRC & "\" & w_todoufukenCD & "\PL", w_PLFile) Then
                                 swPL_OUT = New System.IO.StreamWriter(w_PLFile, False, TheEncoding)
 
-                                For w_Flg = 0 To m_OutPL_cnt - 1
-                                    swPL_OUT.WriteLine(m_OutPL_Rec(w_Flg))
+                                For w_idx = 0 To m_OutPL_cnt - 1
+                                    swPL_OUT.WriteLine(m_OutPL_Rec(w_idx))
                                 Next
                                 swPL_OUT.Close()
 
@@ -360,8 +360,8 @@ JMPPL_OUT:
                     swIndex_Out = New System.IO.StreamWriter(m_CampaignSRC & "\" & w_todoufukenCD & "\TOC\index.txt", False, TheEncoding)
                     ' The index is written only after all items, so an exception while processing
                     ' an item leaves TOC empty.
-                    For w_Flg = 0 To m_Index_cnt - 1
-                        swIndex_Out.WriteLine(m_Index_rec(w_Flg))
+                    For w_idx = 0 To m_Index_cnt - 1
+                        swIndex_Out.WriteLine(m_Index_rec(w_idx))
                     Next
                     swIndex_Out.Close()
                     Call Addmsg("情報:" & vbTab & "index.txtを作成しました。")

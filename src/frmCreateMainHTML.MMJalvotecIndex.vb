@@ -10,7 +10,7 @@ Partial Public Class frmCreateMainHTML
         'メンテナンス
         Try
             mJalvotecMainIndex = New System.Xml.XmlDocument()
-            Dim xmlPInstuctn As System.Xml.XmlProcessingInstruction
+            Dim xmlPInstruction As System.Xml.XmlProcessingInstruction
             Dim xmlnewatr As System.Xml.XmlAttribute
             Dim NewNode As System.Xml.XmlNode
 
@@ -30,8 +30,8 @@ Partial Public Class frmCreateMainHTML
             ' The declaration is created after the root is appended so that ChildNodes.Item(0) is
             ' the BOOK element. Inserting before that element puts the declaration first in the
             ' document.
-            xmlPInstuctn = mJalvotecMainIndex.CreateProcessingInstruction("xml", "version =""1.0""" & Space(1) & "encoding=""utf-8""")
-            mJalvotecMainIndex.InsertBefore(xmlPInstuctn, mJalvotecMainIndex.ChildNodes.Item(0))
+            xmlPInstruction = mJalvotecMainIndex.CreateProcessingInstruction("xml", "version =""1.0""" & Space(1) & "encoding=""utf-8""")
+            mJalvotecMainIndex.InsertBefore(xmlPInstruction, mJalvotecMainIndex.ChildNodes.Item(0))
 
             Return 0
         Catch ex As Exception

@@ -135,7 +135,7 @@ Public Class frmCreateNewsIndex
 
         Dim retval As Integer
         Dim xlsMsgs() As String
-        Dim xlsMsg As String
+        Dim xlsFolder As String
         Dim i As Integer
 
         Dim wLocalAppFolder As String
@@ -361,19 +361,19 @@ Public Class frmCreateNewsIndex
 
             retval = ArrangeMessage(Errs, FErrs, EErrs, xlsMsgs)
 
-            xlsMsg = System.IO.Path.GetDirectoryName(m_InFile)
+            xlsFolder = System.IO.Path.GetDirectoryName(m_InFile)
 
             ' Err.txt sits in the input workbook's folder and is deleted first, so it holds only
             ' this run's lines.
             If System.IO.File.Exists( _
-                xlsMsg & "\Err.txt") Then
+                xlsFolder & "\Err.txt") Then
 
                 System.IO.File.Delete( _
-                    xlsMsg & "\Err.txt")
+                    xlsFolder & "\Err.txt")
 
             End If
 
-            retval = AddTextFile1(xlsMsg & "\Err.txt", xlsMsgs, wErrMsg)
+            retval = AddTextFile1(xlsFolder & "\Err.txt", xlsMsgs, wErrMsg)
 
             txtInFile.Enabled = True
             txtOutFolder.Enabled = True

@@ -43,7 +43,7 @@ Public Class frmJalvotec
 
         wRecList = GetFileRecs2(m_UnitBookList)
         For i = 0 To wRecList.Length - 1
-            Rec = Split(wRecList.Recs_Renamed(i), ",")
+            Rec = Split(wRecList.Recs(i), ",")
             ' A line without a comma gets an empty second field so Rec(1) can be read.
             If UBound(Rec) = 0 Then ReDim Preserve Rec(1)
 
@@ -505,7 +505,7 @@ Public Class frmJalvotec
                 End If
                 '
                 If (m_CHKPDF = "Y") Then
-                    ' wPDFFiles is refreshed only when CHKPDF is "Y", and setIillust reads it only
+                    ' wPDFFiles is refreshed only when CHKPDF is "Y", and setIllust reads it only
                     ' in that case.
                     If (m_PDFFolder <> "") Then
                         wPDFFiles = Directory.GetFiles(m_PDFFolder, "*", SearchOption.TopDirectoryOnly)
@@ -906,7 +906,7 @@ lblEnd:
     ''' found. Mapping-file names come first, then matches from the illustration folder. PDF files
     ''' are searched only when the folder gave nothing.
     ''' </summary>
-    Public Function setIillust(ByVal sPage As String) As String
+    Public Function setIllust(ByVal sPage As String) As String
         Dim i As Integer
         Dim j As Integer
         Dim illustItem() As String
@@ -915,7 +915,7 @@ lblEnd:
         Dim iRet As Long
         Dim wFoundFlg As Boolean
 
-        setIillust = ""
+        setIllust = ""
 
         'ページ番号に一致するイラストファイル名をセットする
         For i = 0 To m_MappingCSV_cnt - 1
@@ -942,7 +942,7 @@ lblEnd:
                 ' Empty entries, as from ",," or a trailing comma, are skipped.
                 For j = 1 To illustItem.Length
                     If illustItem(j - 1) <> "" Then
-                        setIillust = setIillust & vbTab & Trim(illustItem(j - 1)) & sExte
+                        setIllust = setIllust & vbTab & Trim(illustItem(j - 1)) & sExte
                     End If
                 Next
             End If
@@ -963,7 +963,7 @@ lblEnd:
             ' gives "12345-45".
             iRet = InStr(Path.GetFileNameWithoutExtension(wIllustFiles(i)), wPage)
             If iRet > 0 Then
-                setIillust = setIillust & vbTab & Path.GetFileNameWithoutExtension(wIllustFiles(i)) & ".svg"
+                setIllust = setIllust & vbTab & Path.GetFileNameWithoutExtension(wIllustFiles(i)) & ".svg"
                 wFoundFlg = True
             End If
         Next
@@ -979,7 +979,7 @@ lblEnd:
                     wPage = Strings.Left(sPage, 7) & "-" & Strings.Right(sPage, 2)
                     iRet = InStr(Path.GetFileNameWithoutExtension(wPDFFiles(i)), wPage)
                     If iRet > 0 Then
-                        setIillust = setIillust & vbTab & Path.GetFileNameWithoutExtension(wPDFFiles(i)) & ".pdf"
+                        setIllust = setIllust & vbTab & Path.GetFileNameWithoutExtension(wPDFFiles(i)) & ".pdf"
                     End If
                 Next
             End If
@@ -1003,7 +1003,7 @@ lblEnd:
         Dim ifolder As Integer
         Dim IsStartPg As Boolean
         Dim PreItem() As String
-        Dim wLink As OMHPages
+        Dim wLink As OHMPages
         Dim iLinkCnt As Integer
         Dim isMapping As Boolean
         Dim iVal As Integer
@@ -1102,11 +1102,11 @@ lblEnd:
                     wRec = wRec & ControlChars.Tab & Trim(m_PLcsv(idata).strItem(12))
                     wRec = wRec & ControlChars.Tab & Trim(m_PLcsv(idata).strItem(13))
 
-                    wStr = setIillust(Trim(m_PLcsv(idata).strItem(1)))
+                    wStr = setIllust(Trim(m_PLcsv(idata).strItem(1)))
                     If (wStr <> "") Then
                         wRec = wRec & wStr
                     Else
-                        ' Keeps an empty illustration column when setIillust found nothing.
+                        ' Keeps an empty illustration column when setIllust found nothing.
                         wRec = wRec & ControlChars.Tab
                     End If
 
@@ -1166,8 +1166,8 @@ lblEnd:
                             wRec = "LinkNews2"
                             wRec = wRec & vbTab & Trim(m_PLcsv(idata).strItem(6))
                             wRec = wRec & vbTab
-                            wRec = wRec & vbTab & Trim(wLink.OMHPage(iLinkCnt).BookID)
-                            wRec = wRec & vbTab & Trim(wLink.OMHPage(iLinkCnt).PDF) & ".pdf"
+                            wRec = wRec & vbTab & Trim(wLink.OHMPage(iLinkCnt).BookID)
+                            wRec = wRec & vbTab & Trim(wLink.OHMPage(iLinkCnt).PDF) & ".pdf"
                             wRec = wRec & vbTab
                             wRec = wRec & vbTab
                             m_OutLink_Recs(m_OutLink_cnt - 1) = wRec
@@ -1341,7 +1341,7 @@ lblEnd:
     ''' Returns every loaded manual row whose column C equals the trimmed part number, as book ID
     ''' and column A text. Length is 0 when none match or on error.
     ''' </summary>
-    Private Function GetOHPDFFile(ByVal PNum As String) As OMHPages
+    Private Function GetOHPDFFile(ByVal PNum As String) As OHMPages
         Try
             Dim i As Long
 
@@ -1349,9 +1349,9 @@ lblEnd:
             For i = 0 To m_OHXLS_cnt - 1
                 If m_OHXLS(i).strItem(3) = Trim(PNum) Then
                     GetOHPDFFile.Length = GetOHPDFFile.Length + 1
-                    ReDim Preserve GetOHPDFFile.OMHPage(GetOHPDFFile.Length - 1)
-                    GetOHPDFFile.OMHPage(GetOHPDFFile.Length - 1).BookID = m_OHXLS(i).strItem(0)
-                    GetOHPDFFile.OMHPage(GetOHPDFFile.Length - 1).PDF = m_OHXLS(i).strItem(1)
+                    ReDim Preserve GetOHPDFFile.OHMPage(GetOHPDFFile.Length - 1)
+                    GetOHPDFFile.OHMPage(GetOHPDFFile.Length - 1).BookID = m_OHXLS(i).strItem(0)
+                    GetOHPDFFile.OHMPage(GetOHPDFFile.Length - 1).PDF = m_OHXLS(i).strItem(1)
                 End If
             Next
         Catch ex As Exception
@@ -1399,7 +1399,7 @@ lblEnd:
                         bufStr1 = bufStr1 & vbTab & Strings.Left(Trim(m_PLcsv(j).strItem(6)), 3)
                         'ﾕﾆｯﾄﾌﾞｯｸのID
                         bufStr1 = bufStr1 & vbTab & Trim(m_PLcsv(j).strItem(6))
-                        wIllust = setIillust(m_PLcsv(j).strItem(6))
+                        wIllust = setIllust(m_PLcsv(j).strItem(6))
                         wIllustItems = Split(wIllust, vbTab)
                         'ｲﾗｽﾄの数
                         bufStr1 = bufStr1 & vbTab & "*" & CType(wIllustItems.Length - 1, String)

@@ -43,9 +43,9 @@ Public Class frmMain
 
             ' If the trimming below throws, the title keeps this full version.
             Me.Text = "CyreNex.NET Ver." + objFileInfo.ProductVersion.ToString
-            Dim srtVersuib As String
-            srtVersuib = Strings.Left(objFileInfo.ProductVersion.ToString, InStrRev(objFileInfo.ProductVersion.ToString, ".") - 1)
-            Me.Text = "CyreNex.NET Ver." & srtVersuib
+            Dim strVersion As String
+            strVersion = Strings.Left(objFileInfo.ProductVersion.ToString, InStrRev(objFileInfo.ProductVersion.ToString, ".") - 1)
+            Me.Text = "CyreNex.NET Ver." & strVersion
 
         Catch ex As Exception
             MsgBox("INIﾌｧｲﾙﾛｰﾄﾞで次のｴﾗｰが発生しました。ｼｽﾃﾑ担当者に連絡してください。:" + ex.Message, MsgBoxStyle.Critical, "ｴﾗｰ")

@@ -250,7 +250,7 @@ Public Class frmOHManualBook
             Dim attr As XmlAttribute
             Dim wFolder() As String
             Dim I As Long
-            Dim Msgw As String
+            Dim wPDFFile As String
             Dim wError As Boolean
             'Get LangCode、Book code、BookTitle
 
@@ -298,20 +298,20 @@ Public Class frmOHManualBook
 
                     If Len(Trim(.Cells(Lp, 1).Text)) > 0 Then
                         If CheckName(Trim(.Cells(Lp, 1).Text)) Then
-                            Msgw = ""
+                            wPDFFile = ""
                             For I = 0 To m_PDFFolders.Length - 1
                                 ' Folders are searched in configured order and the first folder
                                 ' holding a "<no>_*.pdf" match wins. Within one folder Dir returns
                                 ' a single match even if several files fit.
-                                Msgw = Dir(m_PDFFolders.Folders(I).FolderName & "\" & Trim(.Cells(Lp, 1).Text) & "_*.pdf")
-                                If Msgw <> "" Then
-                                    Msgw = m_PDFFolders.Folders(I).FolderName & "\" & Msgw
+                                wPDFFile = Dir(m_PDFFolders.Folders(I).FolderName & "\" & Trim(.Cells(Lp, 1).Text) & "_*.pdf")
+                                If wPDFFile <> "" Then
+                                    wPDFFile = m_PDFFolders.Folders(I).FolderName & "\" & wPDFFile
                                     Exit For
                                 End If
                             Next I
-                            If Len(Trim(Msgw)) > 0 Then
+                            If Len(Trim(wPDFFile)) > 0 Then
                                 '存在する
-                                FileCopy(Msgw, m_OutFolder & "\" & BookCode & "\HTML\" & Trim(.Cells(Lp, 1).Text) & ".pdf")
+                                FileCopy(wPDFFile, m_OutFolder & "\" & BookCode & "\HTML\" & Trim(.Cells(Lp, 1).Text) & ".pdf")
                                 chkPDF = True
                                 Select Case LangCode
                                     ' Each title is column 3, a space, then column 2. The same
@@ -505,15 +505,15 @@ L0:
         End Try
     End Function
     Private Function CheckName(wStr As String) As Boolean
-        Dim strase As String
+        Dim strChar As String
         Dim I As Long
         CheckName = True
         ' An empty string passes because the loop never runs.
         For I = 1 To Len(wStr)
-            strase = Mid(wStr, I, 1)
+            strChar = Mid(wStr, I, 1)
             ' The leading "-" in the class is literal. Any other character, including a space or a
             ' full-width letter, fails the check.
-            If strase Like "[-_A-Za-z0-9]" Then
+            If strChar Like "[-_A-Za-z0-9]" Then
             Else
                 CheckName = False
                 Exit For

@@ -14,9 +14,9 @@ Public Class RulesTests
     <Fact>
     Public Sub AnOHWorkbookNameWithoutThreePartsGivesNoBook()
         Dim book = GetBookInfoFromOHMExcelFile("/lists/OH01EN_M100_Pump_Unit.xlsx")
-        Assert.Equal({"OH01EN", "M100", "Pump", "EN"}, {book.BookID, book.LinkModel, book.BookTitle, book.Langueage})
+        Assert.Equal({"OH01EN", "M100", "Pump", "EN"}, {book.BookID, book.LinkModel, book.BookTitle, book.Language})
         book = GetBookInfoFromOHMExcelFile("/lists/OH01EN_M100.xlsx")
-        Assert.Equal({"", "", "", ""}, {book.BookID, book.LinkModel, book.BookTitle, book.Langueage})
+        Assert.Equal({"", "", "", ""}, {book.BookID, book.LinkModel, book.BookTitle, book.Language})
     End Sub
 
     <Fact>
