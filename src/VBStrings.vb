@@ -55,7 +55,7 @@ Public Class VBStrings
 
 		'取り出してStringにする
 		With System.Text.Encoding.GetEncoding("Shift-JIS")
-			Dim buf() As Byte = CType(Array.CreateInstance(GetType(Byte), Length), Byte())
+			Dim buf(Length - 1) As Byte
 			Array.Copy(.GetBytes(str), Start - 1, buf, 0, Length)
 			Dim Result As String = .GetString(buf)
 

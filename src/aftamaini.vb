@@ -331,8 +331,6 @@ Class aftamaini
     ''' </summary>
     Public Function LoadINIFile() As Integer
         On Error GoTo ErrorHandler
-        Dim Tmp As String
-        Dim R As Integer
 
         LoadINIFile = 0
         ' In VB, a string compared with Nothing is also equal to "". So the empty name set in New
@@ -347,12 +345,12 @@ Class aftamaini
             LoadINIFile = -1
             Exit Function
         End If
-        wMainLeft = GetAftamaINI(INIFile, "Settings", "MainLeft", CStr(1000))
-        wMainTop = GetAftamaINI(INIFile, "Settings", "MainTop", CStr(1000))
-        wMainWidth = GetAftamaINI(INIFile, "Settings", "MainWidth", CStr(6500))
+        wMainLeft = GetAftamaINI(INIFile, "Settings", "MainLeft", "1000")
+        wMainTop = GetAftamaINI(INIFile, "Settings", "MainTop", "1000")
+        wMainWidth = GetAftamaINI(INIFile, "Settings", "MainWidth", "6500")
         ' The key is spelled "MainHeigh" here and in UpdateINIFile. Both must keep the same
         ' spelling, or the height will no longer round-trip.
-        wMainHeight = GetAftamaINI(INIFile, "Settings", "MainHeigh", CStr(6500))
+        wMainHeight = GetAftamaINI(INIFile, "Settings", "MainHeigh", "6500")
         ' Key names differ from the property names (e.g. KATOMAPPINGFILE for MAPPINGFILE). Each
         ' section/key pair here must match its pair in UpdateINIFile exactly.
         wMAPPINGFILE = GetAftamaINI(INIFile, "JALVOTEC", "KATOMAPPINGFILE", "")
@@ -391,8 +389,6 @@ ErrorHandler:
     ''' </summary>
     Public Function UpdateINIFile() As Integer
         On Error GoTo ErrorHandler
-        Dim Tmp As String
-        Dim R As Integer
 
         UpdateINIFile = 0
         SetAftamaINI(INIFile, "Settings", "MainLeft", wMainLeft)

@@ -136,12 +136,9 @@ Module basCommon
             End If
         End If
 
-        Dim xdoc As New System.Xml.Linq.XDocument()
         Dim xmldoc As New System.Xml.Linq.XDocument()
 
         xmldoc = XDocument.Load(InFileName)
-
-        xdoc = New XDocument
 
         Dim wSettings As New XmlWriterSettings
         Dim sw As XmlWriter
@@ -187,12 +184,8 @@ Module basCommon
             End If
         End If
 
-        Dim xdoc As New System.Xml.Linq.XDocument()
-
         Dim xmldoc As New System.Xml.Linq.XDocument()
         xmldoc = XDocument.Load(InFileName)
-
-        xdoc = New XDocument
 
         Dim wSettings As New XmlWriterSettings
         Dim sw As XmlWriter
@@ -257,7 +250,6 @@ Module basCommon
 
         AddTextFile1 = 0
         Dim newTextFile As Object
-        Dim intError As Object
         Dim fs As Object = CreateObject("Scripting.FileSystemObject")
         newTextFile = fs.OpenTextFile(FileName, 8, True)
         If Err.Number = 0 Then
@@ -269,7 +261,6 @@ Module basCommon
             newTextFile.Close()
             newTextFile = Nothing
         Else
-            intError = Err.Number
             Err.Clear()
         End If
         fs = Nothing

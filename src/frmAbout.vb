@@ -12,7 +12,7 @@ Public Class frmAbout
         Dim myVersionInfo As FileVersionInfo = FileVersionInfo.GetVersionInfo(Assembly.GetExecutingAssembly().Location)
         Me.Text = "北野機工用aftamaｿｰｽﾃﾞｰﾀ作成ﾂｰﾙ"
         lblTitle.Text = "北野機工用aftamaｿｰｽﾃﾞｰﾀ作成ﾂｰﾙ"
-        lblVersion.Text = "Version" + Space(1) + myVersionInfo.ProductVersion.ToString()
+        lblVersion.Text = "Version" + Space(1) + myVersionInfo.ProductVersion
         lblDescription.Text = My.Application.Info.Copyright
         TextBoxDisclaimer.Text = "警告！　この製品は、日本国著作権法及び国際条約により保護されています。" +
                                  "この製品の全部または一部を無断で複製したり、無断で複製物を頒布すると、著作権の侵害となりますのでご注意ください"

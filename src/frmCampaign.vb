@@ -373,9 +373,7 @@ JMPPL_OUT:
                 Call Addmsg("----------------------------------------------------------")
             End If
 
-            If iRet = 99 Then
-                iRet = 99
-            Else
+            If iRet <> 99 Then
                 Call Addmsg("情報:" & vbTab & "ｴﾗｰはありませんでした。")
             End If
         Catch ex As System.Exception

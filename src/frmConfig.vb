@@ -71,11 +71,10 @@ Public Class frmConfig
     End Sub
 
     Private Sub frmConfig_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim iret As Integer
         Dim arg() As String
         Dim icnt As Integer
 
-        iret = clsAftamaini.LoadINIFile()
+        clsAftamaini.LoadINIFile()
 
         txtMappingFile.Text = clsAftamaini.MAPPINGFILE
         txtIllustFolder.Text = clsAftamaini.ILLUSTFOLDER

@@ -11,7 +11,6 @@ Public Class frmCreateMMManualBook
     ''' </summary>
     Dim m_Heads() As String = New String(5) {}
     Dim m_HeadsID() As String = New String(5) {}
-    Dim m_PDFFIles() As String
     Dim m_BOOKID As String
     ''' <summary>
     ''' Header lines for the log. EErrs holds the footer lines.
@@ -417,8 +416,7 @@ L0:
             a2.Value = BookTitle
             book_element.Attributes.SetNamedItem(a2)
 
-            Dim book_node As XmlNode
-            book_node = wDoc.AppendChild(book_element)
+            wDoc.AppendChild(book_element)
 
             ' 処理命令の作成
             Dim pi As XmlProcessingInstruction = wDoc.CreateProcessingInstruction("xml", "version =""1.0""" & Space(1) & "encoding=""utf-8""")
@@ -537,7 +535,7 @@ L0:
         Dim wChildren2 As XmlNodeList
         Dim wAttrs As XmlNamedNodeMap
         Dim wAttr As XmlAttribute, a2 As XmlAttribute
-        Dim instance_chapter As XmlNode, newNode As XmlNode
+        Dim instance_chapter As XmlNode
         Try
 
             If Node.HasChildNodes Then
@@ -557,7 +555,7 @@ L0:
                     a2.Value = m_HeadsID(intNodeLevel)
                     instance_chapter.Attributes.SetNamedItem(a2)
 
-                    newNode = Node.AppendChild(instance_chapter)
+                    Node.AppendChild(instance_chapter)
                 Else
                     wChildren2 = Node.ChildNodes
                     For Each wNode2 In wChildren2
@@ -598,7 +596,7 @@ L0:
                                         a2 = xDoc.CreateAttribute("id")
                                         a2.Value = m_HeadsID(intNodeLevel)
                                         instance_chapter.Attributes.SetNamedItem(a2)
-                                        newNode = wNode2.AppendChild(instance_chapter)
+                                        wNode2.AppendChild(instance_chapter)
                                     End If
                                 End If
                             Next
@@ -623,7 +621,7 @@ L0:
                     a2.Value = m_HeadsID(intNodeLevel)
                     instance_chapter.Attributes.SetNamedItem(a2)
 
-                    newNode = Node.AppendChild(instance_chapter)
+                    Node.AppendChild(instance_chapter)
                 End If
             End If
             AddHeadNode = 0

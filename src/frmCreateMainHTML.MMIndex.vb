@@ -196,7 +196,7 @@ Partial Public Class frmCreateMainHTML
     Private Function AddChapterNodesMM(xlsSheet As Excel.Worksheet) As Integer
 
 
-        Dim subNode, subNode2, subNode3, tmpNode, tmpNode2 As XmlNode
+        Dim subNode, tmpNode, tmpNode2 As XmlNode
         Dim subNodeAttr As XmlAttribute
 
         Try
@@ -220,7 +220,7 @@ Partial Public Class frmCreateMainHTML
             'Chapter
             With xlsSheet '&&1.2
                 Dim i As Integer
-                Dim wCtg, wBookName As String '&&1.0.6
+                Dim wCtg As String '&&1.0.6
 
                 i = 2 '&&1.2
                 wCtg = "" '&&1.2
@@ -240,10 +240,9 @@ Partial Public Class frmCreateMainHTML
                                 tmpNode2.Attributes.SetNamedItem(subNodeAttr)
                                 tmpNode = Nothing
                             End If '&&1.2
-                            subNode2 = subNode.AppendChild(tmpNode2) '&&1.2',1.2.2
+                            subNode.AppendChild(tmpNode2) '&&1.2',1.2.2
                             tmpNode2 = Nothing
                             wCtg = ""   'add ctg set
-                            wBookName = ""  '&&1.0.6
                         End If
                         wCtg = Trim(.cells(i, 1).Text) '&&1.2
                         tmpNode2 = mInstanceIndex.CreateElement("Chapter") '&&1.2
@@ -266,7 +265,6 @@ Partial Public Class frmCreateMainHTML
                     ' A row without a book code can still open a chapter, but it adds no
                     ' ChapterItem.
                     If VB.Len(Trim(.Cells(i, 9).Text)) > 0 Then '&&1.2+
-                        wBookName = .cells(i, 9).Text '&&1.0.6
                         'ChapterItem
                         tmpNode = mInstanceIndex.CreateElement("ChapterItem") '&&1.2+
                         'JP_HTML
@@ -295,7 +293,7 @@ Partial Public Class frmCreateMainHTML
                         subNodeAttr = mInstanceIndex.CreateAttribute("id_b") '&&1.0.6
                         subNodeAttr.Value = .cells(i, 9).Text '&&1.0.6
                         tmpNode.Attributes.SetNamedItem(subNodeAttr) '&&1.0.6
-                        subNode3 = tmpNode2.AppendChild(tmpNode) '&&1.2+
+                        tmpNode2.AppendChild(tmpNode) '&&1.2+
                         '                                                                                    【2016/4/5】ここから
                         wJalvotecBookCnt = wJalvotecBookCnt + 1 '&&1.2+.ctg.add
                         '                                                                                    【2016/4/6】ここまで
@@ -315,12 +313,12 @@ Partial Public Class frmCreateMainHTML
                         ' tmpNode is the ChapterItem appended last, so it is already the last
                         ' child. Appending an existing child moves it, so no second item is
                         ' created.
-                        subNode3 = tmpNode2.AppendChild(tmpNode) '&&1.2.2,1.0.4
+                        tmpNode2.AppendChild(tmpNode) '&&1.2.2,1.0.4
                         tmpNode = Nothing           'add
                     End If                  '&&1.2.2,1.0.4
                 End If                      '&&1.2.2,1.0.4
-                subNode2 = subNode.AppendChild(tmpNode2) '&&1.2.2
-                subNode2 = mInstanceIndex.DocumentElement.AppendChild(subNode) '&&1.2.2,&&1.2
+                subNode.AppendChild(tmpNode2) '&&1.2.2
+                mInstanceIndex.DocumentElement.AppendChild(subNode) '&&1.2.2,&&1.2
             End With '&&1.2
             AddChapterNodesMM = 0
         Catch ex As Exception

@@ -12,7 +12,6 @@ Partial Public Class frmCreateMainHTML
             mJalvotecMainIndex = New System.Xml.XmlDocument()
             Dim xmlPInstruction As System.Xml.XmlProcessingInstruction
             Dim xmlnewatr As System.Xml.XmlAttribute
-            Dim NewNode As System.Xml.XmlNode
 
             Dim mBook As System.Xml.XmlNode
             mBook = mJalvotecMainIndex.CreateElement("BOOK")
@@ -25,7 +24,7 @@ Partial Public Class frmCreateMainHTML
             xmlnewatr = mJalvotecMainIndex.CreateAttribute("zh_title")
             xmlnewatr.Value = "JALVOTEC Web Overhawl Manual List"
             mBook.Attributes.SetNamedItem(xmlnewatr)
-            NewNode = mJalvotecMainIndex.AppendChild(mBook)
+            mJalvotecMainIndex.AppendChild(mBook)
 
             ' The declaration is created after the root is appended so that ChildNodes.Item(0) is
             ' the BOOK element. Inserting before that element puts the declaration first in the
@@ -109,12 +108,9 @@ Partial Public Class frmCreateMainHTML
             Dim mSecNode As System.Xml.XmlNode
             Dim mPCateNode As System.Xml.XmlNode
             Dim mKBookNode As System.Xml.XmlNode
-            Dim mCatgNode As System.Xml.XmlNode
-            Dim BookNode As System.Xml.XmlNode
             Dim mAttr As System.Xml.XmlAttribute
             Dim mXLNo As Integer
             Dim mXLSpec As String
-            Dim mKBook As String
             Dim mKBookCnt As Integer
 
             mSecNode = mJalvotecMainIndex.CreateElement("Section")
@@ -141,13 +137,12 @@ Partial Public Class frmCreateMainHTML
                                         mAttr = mJalvotecMainIndex.CreateAttribute("JalvotecBookCnt")
                                         mAttr.Value = CStr(mKBookCnt + 1)
                                         mPCateNode.Attributes.SetNamedItem(mAttr)
-                                        BookNode = mPCateNode.AppendChild(mKBookNode)
+                                        mPCateNode.AppendChild(mKBookNode)
                                         mKBookNode = Nothing
                                     End If
-                                    mCatgNode = mSecNode.AppendChild(mPCateNode)
+                                    mSecNode.AppendChild(mPCateNode)
                                     mPCateNode = Nothing
                                     mXLSpec = ""
-                                    mKBook = ""
                                 End If
                                 mXLSpec = Trim(.Cells(mXLNo, 1).Text)
                                 mPCateNode = mJalvotecMainIndex.CreateElement("ProductCategory")
@@ -167,7 +162,6 @@ Partial Public Class frmCreateMainHTML
                                 mKBookCnt = 0
                             End If
                             If Len(Trim$(.Cells(mXLNo, 9).Text)) > 0 Then
-                                mKBook = .Cells(mXLNo, 9).Text
                                 mKBookNode = mJalvotecMainIndex.CreateElement("JalvotecBookCode")
                                 ' The last two characters of the trimmed code pick the language,
                                 ' case-insensitively. For example, "ABC123ja" has length 8, so
@@ -210,7 +204,7 @@ Partial Public Class frmCreateMainHTML
                                 mAttr = mJalvotecMainIndex.CreateAttribute("id_b")
                                 mAttr.Value = .Cells(mXLNo, 9).Text
                                 mKBookNode.Attributes.SetNamedItem(mAttr)
-                                BookNode = mPCateNode.AppendChild(mKBookNode)
+                                mPCateNode.AppendChild(mKBookNode)
                                 mKBookCnt = mKBookCnt + 1
                             End If
 [Continue]:
@@ -224,10 +218,10 @@ Partial Public Class frmCreateMainHTML
                         mAttr = mJalvotecMainIndex.CreateAttribute("JalvotecBookCnt")
                         mAttr.Value = CStr(mKBookCnt + 1)
                         mPCateNode.Attributes.SetNamedItem(mAttr)
-                        BookNode = mPCateNode.AppendChild(mKBookNode)
+                        mPCateNode.AppendChild(mKBookNode)
                         mKBookNode = Nothing
                     End If
-                    mCatgNode = mSecNode.AppendChild(mPCateNode)
+                    mSecNode.AppendChild(mPCateNode)
                 End If
             End With
             Return 0

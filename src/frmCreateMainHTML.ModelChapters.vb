@@ -17,14 +17,10 @@ Partial Public Class frmCreateMainHTML
         Dim nRow As Integer
 
         Dim EL_SECTION As System.Xml.XmlNode
-        Dim EL_SECTIONITEM As System.Xml.XmlNode
 
         Dim EL_CHAPTER1 As System.Xml.XmlNode
-        Dim EL_CHAPTER1ITEM As System.Xml.XmlNode
         Dim EL_CHAPTER2 As System.Xml.XmlNode
-        Dim EL_CHAPTER2ITEM As System.Xml.XmlNode
         Dim EL_CHAPTER3 As System.Xml.XmlNode
-        Dim EL_CHAPTER3ITEM As System.Xml.XmlNode
         Dim EL_CHAPTER4 As System.Xml.XmlNode
         Dim EL_SECTION1 As System.Xml.XmlNode
         Dim ATTR As System.Xml.XmlAttribute
@@ -77,16 +73,16 @@ Partial Public Class frmCreateMainHTML
                                         ' was created, always as the last child. This second
                                         ' AppendChild moves it to the place it already holds, so
                                         ' what matters here is clearing the variable.
-                                        EL_CHAPTER3ITEM = EL_CHAPTER3.AppendChild(EL_CHAPTER4)
+                                        EL_CHAPTER3.AppendChild(EL_CHAPTER4)
                                         EL_CHAPTER4 = Nothing
                                     End If
-                                    EL_CHAPTER2ITEM = EL_CHAPTER2.AppendChild(EL_CHAPTER3)
+                                    EL_CHAPTER2.AppendChild(EL_CHAPTER3)
                                     EL_CHAPTER3 = Nothing
                                 End If
-                                EL_CHAPTER1ITEM = EL_CHAPTER1.AppendChild(EL_CHAPTER2)
+                                EL_CHAPTER1.AppendChild(EL_CHAPTER2)
                                 EL_CHAPTER2 = Nothing
                             End If
-                            EL_SECTIONITEM = EL_SECTION.AppendChild(EL_CHAPTER1)
+                            EL_SECTION.AppendChild(EL_CHAPTER1)
                             EL_CHAPTER1 = Nothing
                             ' Clearing wkC2 and wkC3 forces new level 2 and level 3 chapters under
                             ' the new level 1 chapter, even when columns 5 and 9 repeat the
@@ -118,13 +114,13 @@ Partial Public Class frmCreateMainHTML
                         If Not EL_CHAPTER2 Is Nothing Then
                             If Not EL_CHAPTER3 Is Nothing Then
                                 If Not EL_CHAPTER4 Is Nothing Then
-                                    EL_CHAPTER3ITEM = EL_CHAPTER3.AppendChild(EL_CHAPTER4)
+                                    EL_CHAPTER3.AppendChild(EL_CHAPTER4)
                                     EL_CHAPTER4 = Nothing
                                 End If
-                                EL_CHAPTER2ITEM = EL_CHAPTER2.AppendChild(EL_CHAPTER3)
+                                EL_CHAPTER2.AppendChild(EL_CHAPTER3)
                                 EL_CHAPTER3 = Nothing
                             End If
-                            EL_CHAPTER1ITEM = EL_CHAPTER1.AppendChild(EL_CHAPTER2)
+                            EL_CHAPTER1.AppendChild(EL_CHAPTER2)
                             EL_CHAPTER2 = Nothing
                             ' Clearing wkC3 makes the next row start a new level 3 chapter under
                             ' the new level 2 chapter.
@@ -147,10 +143,10 @@ Partial Public Class frmCreateMainHTML
                     If Trim(.Cells(nRow, 9).Text) <> wkC3 Then
                         If Not EL_CHAPTER3 Is Nothing Then
                             If Not EL_CHAPTER4 Is Nothing Then
-                                EL_CHAPTER3ITEM = EL_CHAPTER3.AppendChild(EL_CHAPTER4)
+                                EL_CHAPTER3.AppendChild(EL_CHAPTER4)
                                 EL_CHAPTER4 = Nothing
                             End If
-                            EL_CHAPTER2ITEM = EL_CHAPTER2.AppendChild(EL_CHAPTER3)
+                            EL_CHAPTER2.AppendChild(EL_CHAPTER3)
                             EL_CHAPTER3 = Nothing
                             wkC3 = ""
                         End If
@@ -189,7 +185,7 @@ Partial Public Class frmCreateMainHTML
                         ATTR = mInstanceIndex.CreateAttribute("id_b")
                         ATTR.Value = StrConv(.Cells(nRow, 21).Text, VbStrConv.Uppercase)
                         EL_CHAPTER4.Attributes.SetNamedItem(ATTR)
-                        EL_CHAPTER3ITEM = EL_CHAPTER3.AppendChild(EL_CHAPTER4)
+                        EL_CHAPTER3.AppendChild(EL_CHAPTER4)
                     End If
                     nRow = nRow + 1
                 Loop
@@ -198,27 +194,27 @@ Partial Public Class frmCreateMainHTML
                 ' column 1 group is attached to the Section only here.
                 If Not EL_CHAPTER3 Is Nothing Then
                     If Not EL_CHAPTER4 Is Nothing Then
-                        EL_CHAPTER3ITEM = EL_CHAPTER3.AppendChild(EL_CHAPTER4)
+                        EL_CHAPTER3.AppendChild(EL_CHAPTER4)
                         EL_CHAPTER4 = Nothing
                     End If
                 End If
                 If Not EL_CHAPTER2 Is Nothing Then
                     If Not EL_CHAPTER3 Is Nothing Then
-                        EL_CHAPTER2ITEM = EL_CHAPTER2.AppendChild(EL_CHAPTER3)
+                        EL_CHAPTER2.AppendChild(EL_CHAPTER3)
                         EL_CHAPTER3 = Nothing
                     End If
                 End If
                 If Not EL_CHAPTER1 Is Nothing Then
                     If Not EL_CHAPTER2 Is Nothing Then
-                        EL_CHAPTER1ITEM = EL_CHAPTER1.AppendChild(EL_CHAPTER2)
+                        EL_CHAPTER1.AppendChild(EL_CHAPTER2)
                         EL_CHAPTER2 = Nothing
                     End If
-                    EL_SECTIONITEM = EL_SECTION.AppendChild(EL_CHAPTER1)
+                    EL_SECTION.AppendChild(EL_CHAPTER1)
                 End If
                 ' The UNIT chapter is attached only when it has children, so an empty one never
                 ' appears.
                 If EL_SECTION1.ChildNodes.Count > 0 Then
-                    EL_SECTIONITEM = EL_SECTION.AppendChild(EL_SECTION1)
+                    EL_SECTION.AppendChild(EL_SECTION1)
                 End If
             End With
             AddChapterNodes = 0
@@ -243,7 +239,6 @@ Partial Public Class frmCreateMainHTML
             Dim EL_SECTION As System.Xml.XmlNode
             Dim EL_CHAPTERITEM As System.Xml.XmlNode
             Dim ATTR As System.Xml.XmlAttribute
-            Dim elWork As System.Xml.XmlNode
             EL_SECTION = mInstanceIndex.CreateElement("Section")
             ATTR = mInstanceIndex.CreateAttribute("title")
             ATTR.Value = "部品情報"
@@ -272,7 +267,7 @@ Partial Public Class frmCreateMainHTML
             ATTR = mInstanceIndex.CreateAttribute("id_b")
             ATTR.Value = "PARTSINFORMATION"
             EL_CHAPTERITEM.Attributes.SetNamedItem(ATTR)
-            elWork = EL_SECTION.AppendChild(EL_CHAPTERITEM)
+            EL_SECTION.AppendChild(EL_CHAPTERITEM)
 
             AddNEWSChapterNode = 0
         Catch ex As Exception
@@ -297,7 +292,6 @@ Partial Public Class frmCreateMainHTML
             Dim ELE_BOOK As System.Xml.XmlNode
             Dim myPI As System.Xml.XmlProcessingInstruction
             Dim ATTR As System.Xml.XmlAttribute
-            Dim elWork As System.Xml.XmlNode
             ELE_BOOK = mJalvotecMainIndex.CreateElement("BOOK")
             ATTR = mJalvotecMainIndex.CreateAttribute("title")
             ATTR.Value = "サンプル工業Webパーツリスト"
@@ -308,7 +302,7 @@ Partial Public Class frmCreateMainHTML
             ATTR = mJalvotecMainIndex.CreateAttribute("zh_title")
             ATTR.Value = "JALVOTEC Web Parts List"
             ELE_BOOK.Attributes.SetNamedItem(ATTR)
-            elWork = mJalvotecMainIndex.AppendChild(ELE_BOOK)
+            mJalvotecMainIndex.AppendChild(ELE_BOOK)
             myPI = mJalvotecMainIndex.CreateProcessingInstruction("xml", "version =""1.0""" & Space(1) & "encoding=""utf-8""")
             ' The root is appended first, and the declaration is then inserted before child 0 so
             ' that it precedes BOOK.

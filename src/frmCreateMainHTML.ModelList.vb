@@ -206,7 +206,6 @@ Error_CreateFolder:
 
             Dim oNode As XmlNode
             Dim AttributeProcess As XmlAttribute
-            Dim newNode As XmlNode
 
             oNode = mInstanceIndex.CreateElement("BOOK")
 
@@ -223,7 +222,7 @@ Error_CreateFolder:
             AttributeProcess.Value = "JALVOTEC Web Parts List"
             oNode.Attributes.SetNamedItem(AttributeProcess)
 
-            newNode = mInstanceIndex.AppendChild(oNode)
+            mInstanceIndex.AppendChild(oNode)
 
 
             CR = mInstanceIndex.CreateProcessingInstruction("xml", "version =""1.0""" & Space(1) & "encoding=""utf-8""")

@@ -21,13 +21,7 @@ Partial Public Class frmCreateMainHTML
             Dim _currentSeriesNode As XmlNode
             Dim _currentModelNode As XmlNode
             Dim _currentChapterNode As XmlNode
-            Dim _newCategory As XmlNode
-            Dim _newSeries As XmlNode
-            Dim _newModel As XmlNode
-            Dim _newChapter As XmlNode
             Dim _newAttr As XmlAttribute
-            Dim k As Integer
-            Dim bookCount As Integer
             Dim wcName As String = ""
             ' Row 1 is the header. Reading stops at the first blank category cell, so rows
             ' below a gap are never read.
@@ -47,20 +41,20 @@ Partial Public Class frmCreateMainHTML
                                     ' The chapter was already appended as the model's last
                                     ' child on its own row. Appending it again moves it to the
                                     ' end, where it already is, so the order does not change.
-                                    _newChapter = _currentModelNode.AppendChild(_currentChapterNode)
+                                    _currentModelNode.AppendChild(_currentChapterNode)
                                     _currentChapterNode = Nothing
                                 End If
 
-                                _newModel = _currentSeriesNode.AppendChild(_currentModelNode)
+                                _currentSeriesNode.AppendChild(_currentModelNode)
                                 _currentModelNode = Nothing
 
-                                _newSeries = _currentCategoryNode.AppendChild(_currentSeriesNode)
+                                _currentCategoryNode.AppendChild(_currentSeriesNode)
                                 _currentSeriesNode = Nothing
                             End If
                         End If
 
                         'カテゴリーけがあるときはカテゴリを追加
-                        _newCategory = mJalvotecMainIndex.DocumentElement.AppendChild(_currentCategoryNode)
+                        mJalvotecMainIndex.DocumentElement.AppendChild(_currentCategoryNode)
                         _currentCategoryNode = Nothing
 
                         wcName = ""
@@ -103,15 +97,15 @@ Partial Public Class frmCreateMainHTML
                         ' シリーズに機種があるときは機種を追加
                         If Not _currentModelNode Is Nothing Then
                             If Not _currentChapterNode Is Nothing Then
-                                _newChapter = _currentModelNode.AppendChild(_currentChapterNode)
+                                _currentModelNode.AppendChild(_currentChapterNode)
                                 _currentChapterNode = Nothing
                             End If
-                            _newModel = _currentSeriesNode.AppendChild(_currentModelNode)
+                            _currentSeriesNode.AppendChild(_currentModelNode)
                             _currentModelNode = Nothing
                         End If
 
                         ' カテゴリーにシリーズを追加
-                        _newSeries = _currentCategoryNode.AppendChild(_currentSeriesNode)
+                        _currentCategoryNode.AppendChild(_currentSeriesNode)
                         _currentSeriesNode = Nothing
 
                         wSeries = ""
@@ -130,7 +124,6 @@ Partial Public Class frmCreateMainHTML
                     _newAttr = mJalvotecMainIndex.CreateAttribute("en_title")
                     _newAttr.Value = mxlsSheet.Cells(i, 7).Text
                     _currentSeriesNode.Attributes.SetNamedItem(_newAttr)
-                    k = 0
                     _newAttr = mJalvotecMainIndex.CreateAttribute("zh_title")
                     _newAttr.Value = mxlsSheet.Cells(i, 8).Text
                     _currentSeriesNode.Attributes.SetNamedItem(_newAttr)
@@ -146,10 +139,10 @@ Partial Public Class frmCreateMainHTML
                     If Not _currentModelNode Is Nothing Then
                         ' 機種にチャプターを追加
                         If Not _currentChapterNode Is Nothing Then
-                            _newChapter = _currentModelNode.AppendChild(_currentChapterNode)
+                            _currentModelNode.AppendChild(_currentChapterNode)
                             _currentChapterNode = Nothing
                         End If
-                        _newModel = _currentSeriesNode.AppendChild(_currentModelNode)
+                        _currentSeriesNode.AppendChild(_currentModelNode)
                         _currentModelNode = Nothing
 
                         wModel = ""
@@ -169,7 +162,6 @@ Partial Public Class frmCreateMainHTML
                     _newAttr = mJalvotecMainIndex.CreateAttribute("zh_title")
                     _newAttr.Value = mxlsSheet.Cells(i, 12).Text
                     _currentModelNode.Attributes.SetNamedItem(_newAttr)
-                    k = 0
                 End If
                 ' A row with an empty column 21 still opens its category, series and model,
                 ' but adds no BookCode. It is logged and the run goes on, so a model can end
@@ -252,10 +244,9 @@ Partial Public Class frmCreateMainHTML
                         _newAttr.Value = "No"
                         _currentChapterNode.Attributes.SetNamedItem(_newAttr)
                     End If
-                    bookCount = bookCount + 1
                     ' Unlike its parents, a BookCode is attached to its model at once.
                     ' _currentChapterNode keeps pointing at it until the model closes.
-                    _newChapter = _currentModelNode.AppendChild(_currentChapterNode)
+                    _currentModelNode.AppendChild(_currentChapterNode)
                 Else
                     AddMessage(Errs, "0", 16, "aftamaﾌﾞｯｸｺｰﾄﾞにﾃﾞｰﾀが存在しません。" & i & "行目。")
                 End If
@@ -267,7 +258,7 @@ Partial Public Class frmCreateMainHTML
             If Not _currentModelNode Is Nothing Then
                 ' 機種にチャプターを追加
                 If Not _currentChapterNode Is Nothing Then
-                    _newChapter = _currentModelNode.AppendChild(_currentChapterNode)
+                    _currentModelNode.AppendChild(_currentChapterNode)
                     _currentChapterNode = Nothing
 
                 End If
@@ -276,7 +267,7 @@ Partial Public Class frmCreateMainHTML
             If Not _currentSeriesNode Is Nothing Then
                 ' シリーズに機種があるときは機種を追加
                 If Not _currentModelNode Is Nothing Then
-                    _newModel = _currentSeriesNode.AppendChild(_currentModelNode)
+                    _currentSeriesNode.AppendChild(_currentModelNode)
                     _currentModelNode = Nothing
 
                 End If
@@ -285,13 +276,13 @@ Partial Public Class frmCreateMainHTML
             If Not _currentCategoryNode Is Nothing Then
                 ' カテゴリーにシリーズを追加
                 If Not _currentSeriesNode Is Nothing Then
-                    _newSeries = _currentCategoryNode.AppendChild(_currentSeriesNode)
+                    _currentCategoryNode.AppendChild(_currentSeriesNode)
                     _currentSeriesNode = Nothing
 
                 End If
             End If
 
-            _newCategory = mJalvotecMainIndex.DocumentElement.AppendChild(_currentCategoryNode)
+            mJalvotecMainIndex.DocumentElement.AppendChild(_currentCategoryNode)
 
             mxlsSheet = Nothing
 

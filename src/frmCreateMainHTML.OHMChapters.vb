@@ -11,11 +11,9 @@ Partial Public Class frmCreateMainHTML
         Dim xmlnew As System.Xml.XmlNode
         Dim xmlnode As System.Xml.XmlNode
         Dim xmlChapterItem As System.Xml.XmlNode
-        Dim xmlChapterItem2 As System.Xml.XmlNode
         Dim xmlatr As System.Xml.XmlAttribute
         Dim iCntr As Integer
         Dim strChapter As String
-        Dim strChapterItem As String
         Dim cntr As Integer
 
         Try
@@ -54,7 +52,6 @@ Partial Public Class frmCreateMainHTML
                             xmlnode = xmlChapter.AppendChild(xmlnew)
                             xmlnew = Nothing
                             strChapter = ""
-                            strChapterItem = ""
                         End If
 
                         strChapter = Trim(.Cells(iCntr, 1).Text)
@@ -72,7 +69,6 @@ Partial Public Class frmCreateMainHTML
                         cntr = 0
                     End If
                     If Len(Trim(.Cells(iCntr, 9).Text)) > 0 Then
-                        strChapterItem = .Cells(iCntr, 9).Text
                         xmlChapterItem = mInstanceIndex.CreateElement("ChapterItem")
                         xmlatr = mInstanceIndex.CreateAttribute("title")
                         ' The column 9 book code ends in a two-letter language suffix, which is
@@ -96,7 +92,7 @@ Partial Public Class frmCreateMainHTML
                         xmlatr.Value = .Cells(iCntr, 9).Text
                         xmlChapterItem.Attributes.SetNamedItem(xmlatr)
 
-                        xmlChapterItem2 = xmlnew.AppendChild(xmlChapterItem)
+                        xmlnew.AppendChild(xmlChapterItem)
                         cntr = cntr + 1
                     End If
                     iCntr = iCntr + 1
@@ -110,7 +106,7 @@ Partial Public Class frmCreateMainHTML
                         ' it has at least one item.
                         xmlatr.Value = CStr(cntr + 1)
                         xmlnew.Attributes.SetNamedItem(xmlatr)
-                        xmlChapterItem2 = xmlnew.AppendChild(xmlChapterItem)
+                        xmlnew.AppendChild(xmlChapterItem)
                         xmlChapterItem = Nothing
                     End If
                 End If
@@ -134,7 +130,6 @@ Partial Public Class frmCreateMainHTML
 
             Dim xmlnode As System.Xml.XmlNode
             Dim xmlprocins As System.Xml.XmlProcessingInstruction
-            Dim xmlnewnode As System.Xml.XmlNode
             Dim xmlatr As System.Xml.XmlAttribute
 
             xmlnode = mJalvotecMainIndex.CreateElement("BOOK")
@@ -149,7 +144,7 @@ Partial Public Class frmCreateMainHTML
             xmlatr.Value = "JALVOTEC Web Overhawl Manual List"
             xmlnode.Attributes.SetNamedItem(xmlatr)
 
-            xmlnewnode = mJalvotecMainIndex.AppendChild(xmlnode)
+            mJalvotecMainIndex.AppendChild(xmlnode)
             xmlprocins = mJalvotecMainIndex.CreateProcessingInstruction("xml", "version =" + Chr(34) + "1.0" + Chr(34) + _
                                                                Space(1) + "encoding=" + Chr(34) + "utf-8" + Chr(34))
             ' The declaration is placed before the BOOK root so it becomes the first node of the
@@ -171,14 +166,11 @@ Partial Public Class frmCreateMainHTML
     Private Function JalvotecAddChapterNodesOHM(ByVal xlsSheet As Microsoft.Office.Interop.Excel.Worksheet) As Integer
 
         Dim xmlnode As System.Xml.XmlNode
-        Dim xmlnode2 As System.Xml.XmlNode
         Dim xmlnew As System.Xml.XmlNode
-        Dim xmlnode_x As System.Xml.XmlNode
         Dim xmlnew_x As System.Xml.XmlNode
         Dim xmlatr As System.Xml.XmlAttribute
         Dim iCntr As Integer
         Dim strChapter As String
-        Dim strChapterCode As String
         Dim iCounter As Integer
 
         Try
@@ -209,13 +201,12 @@ Partial Public Class frmCreateMainHTML
                                     ' so 2 books give "3".
                                     xmlatr.Value = CStr(iCounter + 1)
                                     xmlnew.Attributes.SetNamedItem(xmlatr)
-                                    xmlnode_x = xmlnew.AppendChild(xmlnew_x)
+                                    xmlnew.AppendChild(xmlnew_x)
                                     xmlnew_x = Nothing
                                 End If
-                                xmlnode2 = xmlnode.AppendChild(xmlnew)
+                                xmlnode.AppendChild(xmlnew)
                                 xmlnew = Nothing
                                 strChapter = ""
-                                strChapterCode = ""
                             End If
 
                             strChapter = Trim(.Cells(iCntr, 1).Text)
@@ -237,7 +228,6 @@ Partial Public Class frmCreateMainHTML
                             iCounter = 0
                         End If
                         If Len(Trim(.Cells(iCntr, 9).Text)) > 0 Then
-                            strChapterCode = .Cells(iCntr, 9).Text
                             xmlnew_x = mJalvotecMainIndex.CreateElement("JalvotecBookCode")
                             ' The last two characters of the trimmed column 9 code pick the
                             ' language after uppercasing, so "abc123ja" gives "JA". A code shorter
@@ -281,7 +271,7 @@ Partial Public Class frmCreateMainHTML
                             xmlatr.Value = .Cells(iCntr, 9).Text
                             xmlnew_x.Attributes.SetNamedItem(xmlatr)
 
-                            xmlnode_x = xmlnew.AppendChild(xmlnew_x)
+                            xmlnew.AppendChild(xmlnew_x)
                             iCounter = iCounter + 1
                         End If
                     End If
@@ -294,10 +284,10 @@ NextRow:
                         xmlatr = mJalvotecMainIndex.CreateAttribute("JalvotecBookCnt")
                         xmlatr.Value = CStr(iCounter + 1)
                         xmlnew.Attributes.SetNamedItem(xmlatr)
-                        xmlnode_x = xmlnew.AppendChild(xmlnew_x)
+                        xmlnew.AppendChild(xmlnew_x)
                         xmlnew_x = Nothing
                     End If
-                    xmlnode2 = xmlnode.AppendChild(xmlnew)
+                    xmlnode.AppendChild(xmlnew)
                 End If
 
             End With

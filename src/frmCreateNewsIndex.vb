@@ -248,7 +248,7 @@ Public Class frmCreateNewsIndex
                 ' cnt is 100 integer-divided by the category count, and cnt_t is one less: with 8
                 ' categories cnt is 12 and cnt_t is 11. With no categories that division throws,
                 ' and the Catch below reports it as a failed run.
-                Dim cnt_t As Long = CType((cnt - 1), Long)
+                Dim cnt_t As Long = cnt - 1
 
                 For i = 0 To m_Categories.Length - 1
 
@@ -531,7 +531,6 @@ L0:
         Dim wXMLNode As XmlNode
 
         Dim wXMLAttribute As XmlAttribute
-        Dim aNode As XmlNode
 
         Try
 
@@ -555,7 +554,7 @@ L0:
 
             'BOOKﾉｰﾄﾞをXML文書に追加する
 
-            aNode = mInstanceIndex.AppendChild(wXMLNode)
+            mInstanceIndex.AppendChild(wXMLNode)
 
             'ProcessingInstructionを生成
             wProcInst = mInstanceIndex.CreateProcessingInstruction( _
@@ -592,7 +591,6 @@ L0:
         Dim wXMLParentNode As XmlNode
         Dim wXMLAttribute As XmlAttribute
 
-        Dim aNode As XmlNode
 
         Dim wRow As Integer
 
@@ -654,7 +652,7 @@ L0:
                         wXMLNode.Attributes.SetNamedItem(wXMLAttribute)
 
                         ' カテゴリｰをCategoryに追加する
-                        aNode = wXMLParentNode.AppendChild(wXMLNode)
+                        wXMLParentNode.AppendChild(wXMLNode)
 
                     End If
 
@@ -662,7 +660,7 @@ L0:
 
                 End While
 
-                aNode = mInstanceIndex.DocumentElement.AppendChild(wXMLParentNode)
+                mInstanceIndex.DocumentElement.AppendChild(wXMLParentNode)
 
 
             End With
@@ -691,9 +689,7 @@ L0:
         Dim wXMLParentNode As XmlNode
         Dim wXMLAttribute As XmlAttribute
 
-        Dim aNode As XmlNode
         Dim wChpXMLNode As XmlNode
-        Dim bNode As XmlNode
 
         Dim wRow As Integer
         Dim wCnt As Integer
@@ -775,7 +771,7 @@ L0:
 
                             'ChapterﾉｰﾄﾞをProductCategoryﾉｰﾄﾞに追加する
 
-                            bNode = wChapterNode.AppendChild(wChpXMLNode)
+                            wChapterNode.AppendChild(wChpXMLNode)
 
                             wCnt += 1
 
@@ -786,7 +782,7 @@ L0:
                     End While
 
                     ' ProductCategoryをSectionに追加する
-                    aNode = wXMLParentNode.AppendChild(wChapterNode)
+                    wXMLParentNode.AppendChild(wChapterNode)
 
                 Next
 

@@ -288,7 +288,6 @@ Public Class frmJalvotec
         Dim sw As StreamWriter
         Dim ErrRecFileName As String
         Dim wErrRec() As String
-        Dim iFErrs As Integer
         Dim sFolders() As String
         Dim iRet As Integer
         Dim iVal As Integer
@@ -581,13 +580,13 @@ Public Class frmJalvotec
 
                 Call SetEErrs()
                 ' The header block, messages and footer are merged into wErrRec for appending.
-                iFErrs = ArrangeMessage(Errs, FErrs, EErrs, wErrRec)
+                ArrangeMessage(Errs, FErrs, EErrs, wErrRec)
                 If AllFolder Then
                     ErrFileName = DestFolder & "\Err.txt"
-                    iFErrs = AddTextFile1(ErrFileName, wErrRec, ErrRecFileName)
+                    AddTextFile1(ErrFileName, wErrRec, ErrRecFileName)
                 Else
                     ErrFileName = m_SRC & "\Err.txt"
-                    iFErrs = AddTextFile1(ErrFileName, wErrRec, ErrRecFileName)
+                    AddTextFile1(ErrFileName, wErrRec, ErrRecFileName)
                 End If
             Next iJobID
 
@@ -598,13 +597,13 @@ Public Class frmJalvotec
             ' The normal path has already written each book's block inside the loop, so the log is
             ' written here only on failure.
             If isErr Then
-                iFErrs = ArrangeMessage(Errs, FErrs, EErrs, wErrRec)
+                ArrangeMessage(Errs, FErrs, EErrs, wErrRec)
                 If AllFolder Then
                     ErrFileName = DestFolder & "\Err.txt"
-                    iFErrs = AddTextFile1(ErrFileName, wErrRec, Nothing)
+                    AddTextFile1(ErrFileName, wErrRec, Nothing)
                 Else
                     ErrFileName = m_SRC & "\Err.txt"
-                    iFErrs = AddTextFile1(ErrFileName, wErrRec, Nothing)
+                    AddTextFile1(ErrFileName, wErrRec, Nothing)
                 End If
             End If
 
@@ -1402,7 +1401,7 @@ lblEnd:
                         wIllust = setIllust(m_PLcsv(j).strItem(6))
                         wIllustItems = Split(wIllust, vbTab)
                         'ｲﾗｽﾄの数
-                        bufStr1 = bufStr1 & vbTab & "*" & CType(wIllustItems.Length - 1, String)
+                        bufStr1 = bufStr1 & vbTab & "*" & (wIllustItems.Length - 1)
                         bufStr1 = bufStr1 & vbTab
                         bufStr1 = bufStr1 & vbTab & Trim(m_PLcsv(j).strItem(6)) & Space(1) & Trim(m_PLcsv(j).strItem(7))
                         bufStr1 = bufStr1 & vbTab & Trim(m_PLcsv(j).strItem(6)) & Space(1) & Trim(m_PLcsv(j).strItem(8))
@@ -1460,7 +1459,6 @@ lblEnd:
         Dim parser As Microsoft.VisualBasic.FileIO.TextFieldParser
 
         Try
-            Dim wList As New ArrayList()
             Dim FILENAME As String = strFile
 
             parser = New Microsoft.VisualBasic.FileIO.TextFieldParser(FILENAME, System.Text.Encoding.GetEncoding(932))
@@ -1505,7 +1503,6 @@ lblEnd:
         Dim parser As Microsoft.VisualBasic.FileIO.TextFieldParser
 
         Try
-            Dim wList As New ArrayList()
             Dim FILENAME As String = strFile
 
             parser = New Microsoft.VisualBasic.FileIO.TextFieldParser(FILENAME, System.Text.Encoding.UTF8)
@@ -1549,7 +1546,6 @@ lblEnd:
         Dim parser As Microsoft.VisualBasic.FileIO.TextFieldParser
 
         Try
-            Dim wList As New ArrayList()
             Dim FILENAME As String = strFile
             parser = New Microsoft.VisualBasic.FileIO.TextFieldParser(FILENAME, System.Text.Encoding.GetEncoding(932))
             '区切り文字はコンマ
@@ -1594,7 +1590,6 @@ lblEnd:
         Dim iRecCnt As Long
 
         Try
-            Dim wList As New ArrayList()
             Dim FILENAME As String = strFile
 
             parser = New Microsoft.VisualBasic.FileIO.TextFieldParser(FILENAME, System.Text.Encoding.UTF8)
@@ -1642,7 +1637,6 @@ lblEnd:
 
         Try
             m_DerivedBooksCSV_cnt = 0
-            Dim wList As New ArrayList()
             Dim FILENAME As String = strFile
             '
             parser = New Microsoft.VisualBasic.FileIO.TextFieldParser(FILENAME, System.Text.Encoding.UTF8)
@@ -1720,12 +1714,10 @@ lblErr:
     ''' from several sheets accumulate.
     ''' </summary>
     Private Function ADDOHXLSDB(ByRef xlsSheet As Microsoft.Office.Interop.Excel.Worksheet, ByRef wBook As String) As Integer
-        Dim wVal() As String
         Dim iDX As Integer
         Dim xlCol As Microsoft.Office.Interop.Excel.Worksheet
 
         Try
-            ReDim wVal(3)
             iDX = 1
             xlCol = xlsSheet
             Do While Len(Trim(xlCol.Cells(iDX, 1).Text)) > 0

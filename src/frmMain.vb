@@ -8,7 +8,6 @@ Public Class frmMain
 
     ' INIファイル読み込み
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim ret As Integer
         Try
             ' INIファイル読み込み
             If File.Exists(AftamaINIFile) Then
@@ -38,13 +37,13 @@ Public Class frmMain
 
             End If
             clsAftamaini.INIFileName = AftamaINIFile
-            ret = clsAftamaini.LoadINIFile()
+            clsAftamaini.LoadINIFile()
             Dim objFileInfo As System.Diagnostics.FileVersionInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location)
 
             ' If the trimming below throws, the title keeps this full version.
-            Me.Text = "CyreNex.NET Ver." + objFileInfo.ProductVersion.ToString
+            Me.Text = "CyreNex.NET Ver." + objFileInfo.ProductVersion
             Dim strVersion As String
-            strVersion = Strings.Left(objFileInfo.ProductVersion.ToString, InStrRev(objFileInfo.ProductVersion.ToString, ".") - 1)
+            strVersion = Strings.Left(objFileInfo.ProductVersion, InStrRev(objFileInfo.ProductVersion, ".") - 1)
             Me.Text = "CyreNex.NET Ver." & strVersion
 
         Catch ex As Exception
@@ -77,7 +76,6 @@ Public Class frmMain
     End Sub
 
     Private Sub mnuFileExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileExit.Click
-        Dim ret As Integer
         '終了時にINIファイルを書き込み
         Try
             ' A minimized window reports an off-screen position, so nothing is saved then and the
@@ -89,7 +87,7 @@ Public Class frmMain
                     .MainWidth = CStr(Me.Width)
                     .MainHeight = CStr(Me.Height)
                 End With
-                ret = clsAftamaini.UpdateINIFile()
+                clsAftamaini.UpdateINIFile()
             End If
             ' フォーム クローズ
             Me.Close()

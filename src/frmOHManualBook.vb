@@ -7,7 +7,6 @@ Public Class frmOHManualBook
     Dim FErrs() As String
     'End step Error Message
     Dim EErrs(3) As String
-    Dim chkPDF As Boolean
     Dim xDoc As System.Xml.XmlDocument
 
     Private Sub SetFErrs()
@@ -103,7 +102,6 @@ Public Class frmOHManualBook
             ' match becomes one book.
             m_OHXLSFiles = Directory.GetFiles(txtOHXLSFolder.Text, "*.xls*", SearchOption.TopDirectoryOnly)
             For I = 0 To m_OHXLSFiles.Length - 1
-                chkPDF = False
                 ToolStripStatusLabel1.Text = "分解要領書ﾌﾞｯｸ作成中(" & I + 1 & "/" & m_OHXLSFiles.Length & ")  ﾌｧｲﾙ名:" & System.IO.Path.GetFileName(m_OHXLSFiles(I))
                 AddMessage(Errs, "0", 10000, "")
                 AddMessage(Errs, "0", 10000, "(" & I + 1 & "/" & m_OHXLSFiles.Length & ")  ﾌｧｲﾙ名:" & System.IO.Path.GetFileName(m_OHXLSFiles(I)))
@@ -248,13 +246,11 @@ Public Class frmOHManualBook
             Dim Lp As Integer
             Dim xNode As XmlNode
             Dim attr As XmlAttribute
-            Dim wFolder() As String
             Dim I As Long
             Dim wPDFFile As String
             Dim wError As Boolean
             'Get LangCode、Book code、BookTitle
 
-            wFolder = Split(xlsFile, "_")
             LangCode = GetLangCode(xlsFile)
             BookCode = GetBookCode(xlsFile)
             BookTitle = GetBookTitle(xlsFile)
@@ -312,7 +308,6 @@ Public Class frmOHManualBook
                             If Len(Trim(wPDFFile)) > 0 Then
                                 '存在する
                                 FileCopy(wPDFFile, m_OutFolder & "\" & BookCode & "\HTML\" & Trim(.Cells(Lp, 1).Text) & ".pdf")
-                                chkPDF = True
                                 Select Case LangCode
                                     ' Each title is column 3, a space, then column 2. The same
                                     ' text fills every language up to the book's own, so a JA book
@@ -479,7 +474,6 @@ L0:
             Dim xNode As XmlNode
             Dim attr As XmlAttribute
             Dim xmlformat As XmlProcessingInstruction
-            Dim PNode As XmlNode
 
             ' The Book root repeats the one book title in all three language attributes. PageItem
             ' elements are appended under it.
@@ -494,7 +488,7 @@ L0:
             attr = wDoc.CreateAttribute("zh_title")
             attr.Value = BookTitle
             xNode.Attributes.SetNamedItem(attr)
-            PNode = wDoc.AppendChild(xNode)
+            wDoc.AppendChild(xNode)
             xmlformat = wDoc.CreateProcessingInstruction("xml", "version =""1.0""" & [Space](1) & "encoding=""utf-8""")
             ' The declaration is placed before the root so it is the document's first node.
             wDoc.InsertBefore(xmlformat, wDoc.ChildNodes.Item(0))
