@@ -130,7 +130,7 @@ Module basCommon
 
         If File.Exists(OutFileName) Then
             Dim attr As Integer = GetFileAttr(OutFileName)
-            If attr > 0 And attr <> 32 Then
+            If attr > 0 And attr <> FileAttributes.Archive Then
                 LoadMSXSL2 = attr
                 Exit Function
             End If
@@ -178,7 +178,7 @@ Module basCommon
 
         If File.Exists(OutFileName) Then
             Dim attr As Integer = GetFileAttr(OutFileName)
-            If attr > 0 And attr <> 32 Then
+            If attr > 0 And attr <> FileAttributes.Archive Then
                 LoadMSXSL4 = attr
                 Exit Function
             End If

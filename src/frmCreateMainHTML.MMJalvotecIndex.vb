@@ -34,7 +34,7 @@ Partial Public Class frmCreateMainHTML
 
             Return 0
         Catch ex As Exception
-            AddMessage(Errs, 0, 16, "JalvotecCreateInstanceIndex:" & ex.Message & "処理を終了します。")
+            AddMessage(Errs, 0, MsgBoxStyle.Critical, "JalvotecCreateInstanceIndex:" & ex.Message & "処理を終了します。")
             Return -1
         End Try
     End Function
@@ -91,7 +91,7 @@ Partial Public Class frmCreateMainHTML
             End With
             Return 0
         Catch ex As Exception
-            AddMessage(Errs, 0, 16, "JalvotecAddCategoryNode:" & ex.Message & "処理を終了します。")
+            AddMessage(Errs, 0, MsgBoxStyle.Critical, "JalvotecAddCategoryNode:" & ex.Message & "処理を終了します。")
             Return -1
         End Try
     End Function
@@ -226,7 +226,7 @@ Partial Public Class frmCreateMainHTML
             End With
             Return 0
         Catch ex As Exception
-            AddMessage(Errs, 0, 16, "JalvotecAddChapterNodesMM:" & ex.Message & "処理を終了します。")
+            AddMessage(Errs, 0, MsgBoxStyle.Critical, "JalvotecAddChapterNodesMM:" & ex.Message & "処理を終了します。")
             Return -1
         End Try
     End Function

@@ -29,13 +29,13 @@ Partial Public Class frmCreateMainHTML
                 ' formatted number is checked as it is shown.
                 Do While Len(Trim(.Cells(xlsLineNo, 1).text)) <> 0
                     If Len(Trim(.Cells(xlsLineNo, 1).Text)) = 0 Then
-                        Call AddMessage(Errs, "0", 16, "ｶﾃｺﾞﾘｰIDが未設定です。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                        Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "ｶﾃｺﾞﾘｰIDが未設定です。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                         errsts = -1
                     Else
                         ' Trim strips only leading and trailing spaces, so this catches spaces
                         ' inside the value.
                         If InStr(Trim(.Cells(xlsLineNo, 1).Text), " ") > 0 Then
-                            Call AddMessage(Errs, "0", 16, "ｶﾃｺﾞﾘｰIDにｽﾍﾟｰｽが存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                            Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "ｶﾃｺﾞﾘｰIDにｽﾍﾟｰｽが存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                             errsts = -1
                         Else
                             tokenstr = Trim(.Cells(xlsLineNo, 1).Text)
@@ -46,7 +46,7 @@ Partial Public Class frmCreateMainHTML
                                 ' letters, digits, hyphen and underscore pass, so full-width
                                 ' characters are rejected here.
                                 If Not Mid(tokenstr, x, 1) Like "[-0-9A-Za-z_]" Then
-                                    Call AddMessage(Errs, "0", 16, "ｶﾃｺﾞﾘｰIDに使用できない文字が存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                                    Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "ｶﾃｺﾞﾘｰIDに使用できない文字が存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                                     errsts = -1
                                 End If
                             Next
@@ -56,30 +56,30 @@ Partial Public Class frmCreateMainHTML
                     ' The names in columns 2 to 4 need only be present; any characters are
                     ' allowed.
                     If Len(Trim(.Cells(xlsLineNo, 2).Text)) = 0 Then
-                        Call AddMessage(Errs, "0", 16, "ｺﾝﾃﾝﾂ和文が未設定です。" & xlsLineNo & "行目")
+                        Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "ｺﾝﾃﾝﾂ和文が未設定です。" & xlsLineNo & "行目")
                         errsts = -1
                     End If
                     If Len(Trim(.Cells(xlsLineNo, 3).Text)) = 0 Then
-                        Call AddMessage(Errs, "0", 16, "ｺﾝﾃﾝﾂ英文が未設定です。" & xlsLineNo & "行目")
+                        Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "ｺﾝﾃﾝﾂ英文が未設定です。" & xlsLineNo & "行目")
                         errsts = -1
                     End If
                     If Len(Trim(.Cells(xlsLineNo, 4).Text)) = 0 Then
-                        Call AddMessage(Errs, "0", 16, "ｺﾝﾃﾝﾂ中文が未設定です。" & xlsLineNo & "行目")
+                        Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "ｺﾝﾃﾝﾂ中文が未設定です。" & xlsLineNo & "行目")
                         errsts = -1
                     End If
 
                     If Len(Trim(.Cells(xlsLineNo, 5).Text)) = 0 Then
-                        Call AddMessage(Errs, "0", 16, "ｼﾘｰｽﾞIDが未設定です。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                        Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "ｼﾘｰｽﾞIDが未設定です。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                         errsts = -1
                     Else
                         If InStr(Trim(.Cells(xlsLineNo, 5).Text), " ") > 0 Then
-                            Call AddMessage(Errs, "0", 16, "ｼﾘｰｽﾞIDにｽﾍﾟｰｽが存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                            Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "ｼﾘｰｽﾞIDにｽﾍﾟｰｽが存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                             errsts = -1
                         Else
                             tokenstr = Trim(.Cells(xlsLineNo, 5).Text)
                             For x = 1 To Len(tokenstr)
                                 If Not Mid(tokenstr, x, 1) Like "[-0-9A-Za-z_]" Then
-                                    Call AddMessage(Errs, "0", 16, "ｼﾘｰｽﾞIDに使用できない文字が存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                                    Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "ｼﾘｰｽﾞIDに使用できない文字が存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                                     errsts = -1
                                 End If
                             Next
@@ -88,47 +88,47 @@ Partial Public Class frmCreateMainHTML
 
                     ' Columns 6 to 8 and 14 to 17 are not checked.
                     If Len(Trim(.Cells(xlsLineNo, 9).Text)) = 0 Then
-                        Call AddMessage(Errs, "0", 16, "機種ｺｰﾄﾞが未設定です。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                        Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "機種ｺｰﾄﾞが未設定です。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                         errsts = -1
                     Else
                         If InStr(Trim(.Cells(xlsLineNo, 9).Text), " ") > 0 Then
-                            Call AddMessage(Errs, "0", 16, "機種ｺｰﾄﾞにｽﾍﾟｰｽが存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                            Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "機種ｺｰﾄﾞにｽﾍﾟｰｽが存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                             errsts = -1
                         Else
                             tokenstr = Trim(.Cells(xlsLineNo, 9).Text)
                             For x = 1 To Len(tokenstr)
                                 If Not Mid(tokenstr, x, 1) Like "[-0-9A-Za-z_]" Then
-                                    Call AddMessage(Errs, "0", 16, "機種ｺｰﾄﾞに使用できない文字が存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                                    Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "機種ｺｰﾄﾞに使用できない文字が存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                                     errsts = -1
                                 End If
                             Next
                         End If
                     End If
                     If Len(Trim(.Cells(xlsLineNo, 10).Text)) = 0 Then
-                        Call AddMessage(Errs, "0", 16, "機種（日本語）が未設定です。" & xlsLineNo & "行目")
+                        Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "機種（日本語）が未設定です。" & xlsLineNo & "行目")
                         errsts = -1
                     End If
                     If Len(Trim(.Cells(xlsLineNo, 11).Text)) = 0 Then
-                        Call AddMessage(Errs, "0", 16, "機種（英語）が未設定です。" & xlsLineNo & "行目")
+                        Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "機種（英語）が未設定です。" & xlsLineNo & "行目")
                         errsts = -1
                     End If
                     If Len(Trim(.Cells(xlsLineNo, 12).Text)) = 0 Then
-                        Call AddMessage(Errs, "0", 16, "機種（中国語）が未設定です。" & xlsLineNo & "行目")
+                        Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "機種（中国語）が未設定です。" & xlsLineNo & "行目")
                         errsts = -1
                     End If
 
                     If Len(Trim(.Cells(xlsLineNo, 13).Text)) = 0 Then
-                        Call AddMessage(Errs, "0", 16, "図書ｺｰﾄﾞが未設定です。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                        Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "図書ｺｰﾄﾞが未設定です。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                         errsts = -1
                     Else
                         If InStr(Trim(.Cells(xlsLineNo, 13).Text), " ") > 0 Then
-                            Call AddMessage(Errs, "0", 16, "図書ｺｰﾄﾞにｽﾍﾟｰｽが存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                            Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "図書ｺｰﾄﾞにｽﾍﾟｰｽが存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                             errsts = -1
                         Else
                             tokenstr = Trim(.Cells(xlsLineNo, 13).Text)
                             For x = 1 To Len(tokenstr)
                                 If Not Mid(tokenstr, x, 1) Like "[-0-9A-Za-z_]" Then
-                                    Call AddMessage(Errs, "0", 16, "図書ｺｰﾄﾞに使用できない文字が存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                                    Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "図書ｺｰﾄﾞに使用できない文字が存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                                     errsts = -1
                                 End If
                             Next
@@ -136,17 +136,17 @@ Partial Public Class frmCreateMainHTML
                     End If
 
                     If Len(Trim(.Cells(xlsLineNo, 21).Text)) = 0 Then
-                        Call AddMessage(Errs, "0", 16, "Derived Books(aftamaﾌﾞｯｸｺｰﾄﾞ)が未設定です。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                        Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "Derived Books(aftamaﾌﾞｯｸｺｰﾄﾞ)が未設定です。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                         errsts = -1
                     Else
                         If InStr(Trim(.Cells(xlsLineNo, 21).Text), " ") > 0 Then
-                            Call AddMessage(Errs, "0", 16, "Derived Books(aftamaﾌﾞｯｸｺｰﾄﾞ)にｽﾍﾟｰｽが存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                            Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "Derived Books(aftamaﾌﾞｯｸｺｰﾄﾞ)にｽﾍﾟｰｽが存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                             errsts = -1
                         Else
                             tokenstr = Trim(.Cells(xlsLineNo, 21).Text)
                             For x = 1 To Len(tokenstr)
                                 If Not Mid(tokenstr, x, 1) Like "[-0-9A-Za-z_]" Then
-                                    Call AddMessage(Errs, "0", 16, "Derived Books(aftamaﾌﾞｯｸｺｰﾄﾞ)に使用できない文字が存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                                    Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "Derived Books(aftamaﾌﾞｯｸｺｰﾄﾞ)に使用できない文字が存在します。Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                                     errsts = -1
                                 End If
                             Next
@@ -157,15 +157,15 @@ Partial Public Class frmCreateMainHTML
                     ' Columns 18 to 20 are checked after column 21, so messages for one row appear
                     ' in that order.
                     If Len(Trim(.Cells(xlsLineNo, 18).Text)) = 0 Then
-                        Call AddMessage(Errs, "0", 16, "仕様(和文)が未設定です。ﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                        Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "仕様(和文)が未設定です。ﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                         errsts = -1
                     End If
                     If Len(Trim(.Cells(xlsLineNo, 19).Text)) = 0 Then
-                        Call AddMessage(Errs, "0", 16, "仕様(英文)が未設定です。ﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                        Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "仕様(英文)が未設定です。ﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                         errsts = -1
                     End If
                     If Len(Trim(.Cells(xlsLineNo, 20).Text)) = 0 Then
-                        Call AddMessage(Errs, "0", 16, "仕様(中文)が未設定です。ﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
+                        Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "仕様(中文)が未設定です。ﾒｲﾝHTMLが作成できません。" & xlsLineNo & "行目")
                         errsts = -1
                     End If
                     xlsLineNo = xlsLineNo + 1
@@ -173,13 +173,13 @@ Partial Public Class frmCreateMainHTML
                 ' Reaching here with xlsLineNo still 2 means the loop never ran because row 2 is
                 ' blank.
                 If xlsLineNo = 2 And Len(Trim(.Cells(xlsLineNo, 1).text)) = 0 Then
-                    Call AddMessage(Errs, "0", 16, "先頭行にﾃﾞｰﾀが存在しないか、もしくは全ﾃﾞｰﾀが存在していないようです。")
+                    Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "先頭行にﾃﾞｰﾀが存在しないか、もしくは全ﾃﾞｰﾀが存在していないようです。")
                     errsts = -1
                 End If
             End With
             CheckDataExists = errsts
         Catch ex As Exception
-            Call AddMessage(Errs, "0", 16, "CheckDataExists:" & ex.Message & "処理を終了します。")
+            Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "CheckDataExists:" & ex.Message & "処理を終了します。")
             CheckDataExists = -1
         End Try
     End Function
@@ -256,13 +256,13 @@ Partial Public Class frmCreateMainHTML
 
             End With
             If xlsLineNo = 2 Then
-                Call AddMessage(Errs, "0", 16, "AddCategoryNode:Excelﾌｧｲﾙにﾃﾞｰﾀが存在しないようです。処理を終了します。")
+                Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "AddCategoryNode:Excelﾌｧｲﾙにﾃﾞｰﾀが存在しないようです。処理を終了します。")
                 AddCategoryNode = -1
             Else
                 AddCategoryNode = 0
             End If
         Catch ex As Exception
-            Call AddMessage(Errs, "0", 16, "AddCategoryNode:" & ex.Message & "処理を終了します。")
+            Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "AddCategoryNode:" & ex.Message & "処理を終了します。")
             AddCategoryNode = -1
         End Try
     End Function

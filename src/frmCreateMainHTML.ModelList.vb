@@ -160,7 +160,7 @@ Error_CreateFolder:
 
         Catch ex As Exception
             ' Any exception is logged and becomes -1.
-            basJalvotec.AddMessage(basJalvotec.Errs, "0", 16, "CreateMainHTML:" & ex.Message & "処理を終了します。")
+            basJalvotec.AddMessage(basJalvotec.Errs, "0", MsgBoxStyle.Critical, "CreateMainHTML:" & ex.Message & "処理を終了します。")
             Return -1
         Finally
             ' Set before Close so Excel does not stop on a save prompt.
@@ -235,7 +235,7 @@ Error_CreateFolder:
             Return 0
 
         Catch ex As Exception
-            basJalvotec.AddMessage(basJalvotec.Errs, "0", 16, "CreateInstanceIndex:" & ex.Message & "処理を終了します。")
+            basJalvotec.AddMessage(basJalvotec.Errs, "0", MsgBoxStyle.Critical, "CreateInstanceIndex:" & ex.Message & "処理を終了します。")
             Return -1
         End Try
     End Function

@@ -89,7 +89,7 @@ Partial Public Class frmCreateMainHTML
                         ' The run stops here. Categories already closed stay in
                         ' mJalvotecMainIndex, and the open category, series and model are
                         ' discarded.
-                        AddMessage(Errs, "0", 16, "ｼﾘｰｽﾞｺｰﾄﾞにﾃﾞｰﾀが存在しません。" & i & "行目。処理を終了します。")
+                        AddMessage(Errs, "0", MsgBoxStyle.Critical, "ｼﾘｰｽﾞｺｰﾄﾞにﾃﾞｰﾀが存在しません。" & i & "行目。処理を終了します。")
                         JalvotecAddChapterNodes = -1
                         Exit Function
                     End If
@@ -131,7 +131,7 @@ Partial Public Class frmCreateMainHTML
 
                 If Trim(mxlsSheet.Cells(i, 9).Text) <> wModel Then
                     If Len(Trim(mxlsSheet.Cells(i, 9).Text)) = 0 Then
-                        AddMessage(Errs, "0", 16, "図書ｺｰﾄﾞにﾃﾞｰﾀが存在しません。" & i & "行目。処理を終了します。")
+                        AddMessage(Errs, "0", MsgBoxStyle.Critical, "図書ｺｰﾄﾞにﾃﾞｰﾀが存在しません。" & i & "行目。処理を終了します。")
                         JalvotecAddChapterNodes = -1
                         Exit Function
                     End If
@@ -248,7 +248,7 @@ Partial Public Class frmCreateMainHTML
                     ' _currentChapterNode keeps pointing at it until the model closes.
                     _currentModelNode.AppendChild(_currentChapterNode)
                 Else
-                    AddMessage(Errs, "0", 16, "aftamaﾌﾞｯｸｺｰﾄﾞにﾃﾞｰﾀが存在しません。" & i & "行目。")
+                    AddMessage(Errs, "0", MsgBoxStyle.Critical, "aftamaﾌﾞｯｸｺｰﾄﾞにﾃﾞｰﾀが存在しません。" & i & "行目。")
                 End If
                 i = i + 1
             End While
@@ -291,7 +291,7 @@ Partial Public Class frmCreateMainHTML
         Catch ex As Exception
             ' Nodes appended before the exception stay in the document. The caller sees only
             ' -1 and the logged text.
-            AddMessage(Errs, "0", 16, "JalvotecAddChapterNodes:" & ex.Message & "処理を終了します。")
+            AddMessage(Errs, "0", MsgBoxStyle.Critical, "JalvotecAddChapterNodes:" & ex.Message & "処理を終了します。")
             JalvotecAddChapterNodes = -1
         End Try
 
@@ -333,7 +333,7 @@ Partial Public Class frmCreateMainHTML
             mwSheet = Nothing
 
         Catch ex As Exception
-            AddMessage(Errs, "0", 16, "GetSeriesItems:" & ex.Message & "処理を終了します。")
+            AddMessage(Errs, "0", MsgBoxStyle.Critical, "GetSeriesItems:" & ex.Message & "処理を終了します。")
             ' The arrays can keep entries written before the exception. Callers must go by
             ' Length, not the array bounds.
             GetSeriesItems.Length = 0
@@ -399,7 +399,7 @@ Partial Public Class frmCreateMainHTML
             CreateMainOHMHTML = 0
 
         Catch ex As Exception
-            AddMessage(Errs, "0", 16, "CreateMainOHMHTML:" & ex.Message & "処理を終了します。")
+            AddMessage(Errs, "0", MsgBoxStyle.Critical, "CreateMainOHMHTML:" & ex.Message & "処理を終了します。")
             CreateMainOHMHTML = -1
             Exit Function
 

@@ -16,11 +16,11 @@ Partial Public Class frmCreateMainHTML
             ' scan, so later rows are never checked.
             While Len(Trim(ws.Cells(i, 1).text)) <> 0
                 If Len(Trim(ws.Cells(i, 1).Text)) = 0 Then
-                    AddMessage(Errs, "0", 16, "分解要領書ExcelﾌｧｲﾙのｶﾃｺﾞﾘｰIDが未設定です。" + _
+                    AddMessage(Errs, "0", MsgBoxStyle.Critical, "分解要領書ExcelﾌｧｲﾙのｶﾃｺﾞﾘｰIDが未設定です。" + _
                                         "Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & i & "行目")
                     eOver = -1
                 ElseIf InStr(Trim(ws.Cells(i, 1).Text), " ") > 0 Then
-                    AddMessage(Errs, "0", 16, "分解要領書ExcelﾌｧｲﾙのｶﾃｺﾞﾘｰIDにｽﾍﾟｰｽが存在します。" + _
+                    AddMessage(Errs, "0", MsgBoxStyle.Critical, "分解要領書ExcelﾌｧｲﾙのｶﾃｺﾞﾘｰIDにｽﾍﾟｰｽが存在します。" + _
                                         "Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & i & "行目")
                     eOver = -1
                 Else
@@ -30,7 +30,7 @@ Partial Public Class frmCreateMainHTML
                     ' For example, "A#0$" logs two.
                     For l = 1 To Len(s)
                         If Not (Mid(s, l, 1) Like "[-0-9A-Za-z_]") Then
-                            AddMessage(Errs, "0", 16, "分解要領書ExcelﾌｧｲﾙのｶﾃｺﾞﾘｰIDに使用できない文字が存在します。" + _
+                            AddMessage(Errs, "0", MsgBoxStyle.Critical, "分解要領書ExcelﾌｧｲﾙのｶﾃｺﾞﾘｰIDに使用できない文字が存在します。" + _
                                                 "Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & i & "行目")
                             eOver = -1
                         End If
@@ -41,41 +41,41 @@ Partial Public Class frmCreateMainHTML
                 ' the model names in those languages, and column 9 holds the book code. Column 5
                 ' is not checked.
                 If Len(Trim(ws.Cells(i, 2).Text)) = 0 Then
-                    AddMessage(Errs, "0", 16, "分解要領書Excelﾌｧｲﾙのｺﾝﾃﾝﾂ和文が未設定です。" & i & "行目")
+                    AddMessage(Errs, "0", MsgBoxStyle.Critical, "分解要領書Excelﾌｧｲﾙのｺﾝﾃﾝﾂ和文が未設定です。" & i & "行目")
                     eOver = -1
                 End If
 
                 If Len(Trim(ws.Cells(i, 3).Text)) = 0 Then
-                    AddMessage(Errs, "0", 16, "分解要領書Excelﾌｧｲﾙのｺﾝﾃﾝﾂ英文が未設定です。" & i & "行目")
+                    AddMessage(Errs, "0", MsgBoxStyle.Critical, "分解要領書Excelﾌｧｲﾙのｺﾝﾃﾝﾂ英文が未設定です。" & i & "行目")
                     eOver = -1
                 End If
 
                 If Len(Trim(ws.Cells(i, 4).Text)) = 0 Then
-                    AddMessage(Errs, "0", 16, "分解要領書Excelﾌｧｲﾙのｺﾝﾃﾝﾂ中文が未設定です。" & i & "行目")
+                    AddMessage(Errs, "0", MsgBoxStyle.Critical, "分解要領書Excelﾌｧｲﾙのｺﾝﾃﾝﾂ中文が未設定です。" & i & "行目")
                     eOver = -1
                 End If
 
                 If Len(Trim(ws.Cells(i, 6).Text)) = 0 Then
-                    AddMessage(Errs, "0", 16, "分解要領書Excelﾌｧｲﾙの機種（日本語）が未設定です。" & i & "行目")
+                    AddMessage(Errs, "0", MsgBoxStyle.Critical, "分解要領書Excelﾌｧｲﾙの機種（日本語）が未設定です。" & i & "行目")
                     eOver = -1
                 End If
 
                 If Len(Trim(ws.Cells(i, 7).Text)) = 0 Then
-                    AddMessage(Errs, "0", 16, "分解要領書Excelﾌｧｲﾙの機種（英語）が未設定です。" & i & "行目")
+                    AddMessage(Errs, "0", MsgBoxStyle.Critical, "分解要領書Excelﾌｧｲﾙの機種（英語）が未設定です。" & i & "行目")
                     eOver = -1
                 End If
 
                 If Len(Trim(ws.Cells(i, 8).Text)) = 0 Then
-                    AddMessage(Errs, "0", 16, "分解要領書Excelﾌｧｲﾙの機種（中国語）が未設定です。" & i & "行目")
+                    AddMessage(Errs, "0", MsgBoxStyle.Critical, "分解要領書Excelﾌｧｲﾙの機種（中国語）が未設定です。" & i & "行目")
                     eOver = -1
                 End If
 
                 If Len(Trim(ws.Cells(i, 9).Text)) = 0 Then
-                    AddMessage(Errs, "0", 16, "分解要領書Excelﾌｧｲﾙの図書ｺｰﾄﾞが未設定です。" + _
+                    AddMessage(Errs, "0", MsgBoxStyle.Critical, "分解要領書Excelﾌｧｲﾙの図書ｺｰﾄﾞが未設定です。" + _
                                         "Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & i & "行目")
                     eOver = -1
                 ElseIf InStr(Trim(ws.Cells(i, 9).Text), " ") > 0 Then
-                    AddMessage(Errs, "0", 16, "分解要領書Excelﾌｧｲﾙの図書ｺｰﾄﾞにｽﾍﾟｰｽが存在します。" + _
+                    AddMessage(Errs, "0", MsgBoxStyle.Critical, "分解要領書Excelﾌｧｲﾙの図書ｺｰﾄﾞにｽﾍﾟｰｽが存在します。" + _
                                         "Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & i & "行目")
                     eOver = -1
                 Else
@@ -83,7 +83,7 @@ Partial Public Class frmCreateMainHTML
 
                     For l = 1 To Len(s)
                         If Not (Mid(s, l, 1) Like "[-0-9A-Za-z_]") Then
-                            AddMessage(Errs, "0", 16, "分解要領書Excelﾌｧｲﾙの図書ｺｰﾄﾞに使用できない文字が存在します。" + _
+                            AddMessage(Errs, "0", MsgBoxStyle.Critical, "分解要領書Excelﾌｧｲﾙの図書ｺｰﾄﾞに使用できない文字が存在します。" + _
                                                 "Insctance@INDEX.xmlﾌｧｲﾙ及びﾒｲﾝHTMLが作成できません。" & i & "行目")
                             eOver = -1
                         End If
@@ -97,14 +97,14 @@ Partial Public Class frmCreateMainHTML
             ' This fires only when row 2 itself is blank, meaning the sheet has no data rows to
             ' build from.
             If i = 2 And Len(Trim(ws.Cells(i, 1).text)) = 0 Then
-                AddMessage(Errs, "0", 16, "分解要領書Excelﾌｧｲﾙの先頭行にﾃﾞｰﾀが存在しないか、もしくは全ﾃﾞｰﾀが存在しないかもしれません。" & _
+                AddMessage(Errs, "0", MsgBoxStyle.Critical, "分解要領書Excelﾌｧｲﾙの先頭行にﾃﾞｰﾀが存在しないか、もしくは全ﾃﾞｰﾀが存在しないかもしれません。" & _
                                     i & "行目")
                 eOver = -1
             End If
 
             CheckDataExistsOHM = eOver
         Catch ex As Exception
-            AddMessage(Errs, "0", 16, "CheckDataExistsOHM:" + ex.Message + "処理を終了します。")
+            AddMessage(Errs, "0", MsgBoxStyle.Critical, "CheckDataExistsOHM:" + ex.Message + "処理を終了します。")
             CheckDataExistsOHM = -1
         End Try
 
@@ -161,7 +161,7 @@ Partial Public Class frmCreateMainHTML
             ws = Nothing
             JalvotecAddCategoryNodeOHM = 0
         Catch ex As Exception
-            AddMessage(Errs, "0", 16, "JalvotecAddCategoryNode:" + ex.Message + "処理を終了します。")
+            AddMessage(Errs, "0", MsgBoxStyle.Critical, "JalvotecAddCategoryNode:" + ex.Message + "処理を終了します。")
             JalvotecAddCategoryNodeOHM = -1
         End Try
 
@@ -229,14 +229,14 @@ Partial Public Class frmCreateMainHTML
 
             ' When i is still 2, row 2 was blank and nothing was added to nCat or wCategories.
             If i = 2 Then
-                AddMessage(Errs, "0", 16, "AddCategoryNodeOHM:Excelﾌｧｲﾙにﾃﾞｰﾀが存在しないようです。処理を終了します。")
+                AddMessage(Errs, "0", MsgBoxStyle.Critical, "AddCategoryNodeOHM:Excelﾌｧｲﾙにﾃﾞｰﾀが存在しないようです。処理を終了します。")
                 AddCategoryNodeOHM = -1
                 Exit Function
             End If
 
             AddCategoryNodeOHM = 0
         Catch ex As Exception
-            AddMessage(Errs, "0", 16, "AddCategoryNodeOHM:" + ex.Message + "処理を終了します。")
+            AddMessage(Errs, "0", MsgBoxStyle.Critical, "AddCategoryNodeOHM:" + ex.Message + "処理を終了します。")
             AddCategoryNodeOHM = -1
         End Try
     End Function

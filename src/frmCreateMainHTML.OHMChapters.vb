@@ -118,7 +118,7 @@ Partial Public Class frmCreateMainHTML
             End With
             Return (0)
         Catch ex As Exception
-            AddMessage(Errs, "0", 16, "AddChapterNodesOHM:" + ex.Message + "処理を終了します。")
+            AddMessage(Errs, "0", MsgBoxStyle.Critical, "AddChapterNodesOHM:" + ex.Message + "処理を終了します。")
             Return (-1)
         End Try
 
@@ -152,7 +152,7 @@ Partial Public Class frmCreateMainHTML
             mJalvotecMainIndex.InsertBefore(xmlprocins, mJalvotecMainIndex.ChildNodes.Item(0))
             Return (0)
         Catch ex As Exception
-            AddMessage(Errs, "0", 16, "JalvotecCreateInstanceIndex:" + ex.Message + "処理を終了します。")
+            AddMessage(Errs, "0", MsgBoxStyle.Critical, "JalvotecCreateInstanceIndex:" + ex.Message + "処理を終了します。")
             Return (-1)
         End Try
 
@@ -294,7 +294,7 @@ NextRow:
 
             Return (0)
         Catch ex As Exception
-            AddMessage(Errs, "0", 16, "JalvotecAddChapterNodes:" + ex.Message + "処理を終了します。")
+            AddMessage(Errs, "0", MsgBoxStyle.Critical, "JalvotecAddChapterNodes:" + ex.Message + "処理を終了します。")
             Return (-1)
         End Try
 
@@ -350,7 +350,7 @@ NextRow:
 
             Return (0)
         Catch ex As Exception
-            AddMessage(Errs, "0", 16, "CreateMainMMHTML:" & ex.Message & "処理を終了します。")
+            AddMessage(Errs, "0", MsgBoxStyle.Critical, "CreateMainMMHTML:" & ex.Message & "処理を終了します。")
             Return (-1)
         Finally
             ' With alerts off, Close does not stop on a save prompt. Quit ends the Excel instance

@@ -340,17 +340,17 @@ Public Class frmJalvotec
             If File.Exists(m_MappingFile) Then
                 iRet = getMappingCSVData(m_MappingFile)
                 If iRet <> 0 Then
-                    Call AddMessage(Errs, "0", 16, "組立番号・ｲﾗｽﾄﾏｯﾋﾟﾝｸﾞﾌｧｲﾙの読み込み時にエラーが発生しました。処理を中止します。")
+                    Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "組立番号・ｲﾗｽﾄﾏｯﾋﾟﾝｸﾞﾌｧｲﾙの読み込み時にエラーが発生しました。処理を中止します。")
                     isErr = True
                     ' Leaving the Try this way runs the Finally, which writes the log because
                     ' isErr is set. Any later books in the run are skipped.
                     GoTo lblEnd
                 End If
                 If (m_MappingCSV_cnt = 0) Then
-                    Call AddMessage(Errs, "0", 64, "組立番号・ｲﾗｽﾄﾏｯﾋﾟﾝｸﾞﾌｧｲﾙにﾚｺｰﾄﾞがありませんでした。")
+                    Call AddMessage(Errs, "0", MsgBoxStyle.Information, "組立番号・ｲﾗｽﾄﾏｯﾋﾟﾝｸﾞﾌｧｲﾙにﾚｺｰﾄﾞがありませんでした。")
                 End If
             Else
-                Call AddMessage(Errs, "0", 64, "組立番号・ｲﾗｽﾄﾏｯﾋﾟﾝｸﾞﾌｧｲﾙがありませんでした。")
+                Call AddMessage(Errs, "0", MsgBoxStyle.Information, "組立番号・ｲﾗｽﾄﾏｯﾋﾟﾝｸﾞﾌｧｲﾙがありませんでした。")
                 isErr = True
                 GoTo lblEnd
             End If
@@ -359,7 +359,7 @@ Public Class frmJalvotec
                 Me.ToolStripStatusLabel1.Text = "(" & iJobID + 1 & "/" & sBooks.Length & ") ﾌﾞｯｸ：" & sBooks(iJobID) & " ： ﾃﾞｰﾀ処理初期設定"
                 Me.Refresh()
 
-                Call AddMessage(Errs, "0", 64, "部品表関連ﾌｧｲﾙﾌｫﾙﾀﾞ:" & sBooks(iJobID))
+                Call AddMessage(Errs, "0", MsgBoxStyle.Information, "部品表関連ﾌｧｲﾙﾌｫﾙﾀﾞ:" & sBooks(iJobID))
 
                 Me.ToolStripStatusLabel1.Text = "ｴﾗｰﾘｽﾄ初期化"
                 Me.Refresh()
@@ -416,7 +416,7 @@ Public Class frmJalvotec
                 ' a parts list.
                 SubFolders = Directory.GetFiles(StartFolder & "\" & sBooks(iJobID), "*.csv", SearchOption.TopDirectoryOnly)
                 If SubFolders.Length = 0 Then
-                    Call AddMessage(Errs, "0", 16, "指定した部品関連ﾌｫﾙﾀﾞにはﾌｧｲﾙがありませんでした。処理を中止します。")
+                    Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "指定した部品関連ﾌｫﾙﾀﾞにはﾌｧｲﾙがありませんでした。処理を中止します。")
                     isErr = True
                     GoTo lblEnd
                 End If
@@ -424,13 +424,13 @@ Public Class frmJalvotec
                 ' A missing Chapter.csv only warns, and the contents fall back to one line per
                 ' section. A Chapter.csv that exists but has no rows stops the run.
                 If Not File.Exists(StartFolder & "\" & sBooks(iJobID) & "\Chapter.csv") Then
-                    Call AddMessage(Errs, "0", 64, "章節定義ﾌｧｲﾙがありませんでした。")
+                    Call AddMessage(Errs, "0", MsgBoxStyle.Information, "章節定義ﾌｧｲﾙがありませんでした。")
                     m_ChapterFCSV_cnt = 0
                 End If
                 ' A missing RefertoUnit.csv only warns, and no unit links or reference file are
                 ' produced. A RefertoUnit.csv that exists but has no rows stops the run.
                 If Not File.Exists(StartFolder & "\" & sBooks(iJobID) & "\RefertoUnit.csv") Then
-                    Call AddMessage(Errs, "0", 64, "ﾕﾆｯﾄﾊﾟｰﾂﾌﾞｯｸ参照部品ﾘｽﾄﾌｧｲﾙがありませんでした。")
+                    Call AddMessage(Errs, "0", MsgBoxStyle.Information, "ﾕﾆｯﾄﾊﾟｰﾂﾌﾞｯｸ参照部品ﾘｽﾄﾌｧｲﾙがありませんでした。")
                     m_UnitCSV_cnt = 0
                 End If
                 IsPLcsv = False
@@ -439,24 +439,24 @@ Public Class frmJalvotec
                         Case StrConv("RefertoUnit.csv", VbStrConv.Lowercase)
                             iVal = getUnitCSVData(StartFolder & "\" & sBooks(iJobID) & "\" & "RefertoUnit.csv")
                             If (iVal <> 0) Then
-                                Call AddMessage(Errs, "0", 16, "ﾕﾆｯﾄﾊﾟｰﾂﾌﾞｯｸ参照部品ﾘｽﾄｧｲﾙの読み込み時にエラーが発生しました。処理を中止します。")
+                                Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "ﾕﾆｯﾄﾊﾟｰﾂﾌﾞｯｸ参照部品ﾘｽﾄｧｲﾙの読み込み時にエラーが発生しました。処理を中止します。")
                                 isErr = True
                                 GoTo lblEnd
                             End If
                             If (m_UnitCSV_cnt = 0) Then
-                                Call AddMessage(Errs, "0", 64, "ﾕﾆｯﾄﾊﾟｰﾂﾌﾞｯｸ参照部品ﾘｽﾄﾌｧｲﾙにﾚｺｰﾄﾞがありませんでした。処理を中止します。")
+                                Call AddMessage(Errs, "0", MsgBoxStyle.Information, "ﾕﾆｯﾄﾊﾟｰﾂﾌﾞｯｸ参照部品ﾘｽﾄﾌｧｲﾙにﾚｺｰﾄﾞがありませんでした。処理を中止します。")
                                 isErr = True
                                 GoTo lblEnd
                             End If
                         Case StrConv("Chapter.csv", VbStrConv.Lowercase)
                             iVal = getChapterCSVData(StartFolder & "\" & sBooks(iJobID) & "\" & "Chapter.csv")
                             If (iVal <> 0) Then
-                                Call AddMessage(Errs, "0", 16, "章節定義ﾌｧｲﾙの読み込み時にエラーが発生しました。処理を中止します。")
+                                Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "章節定義ﾌｧｲﾙの読み込み時にエラーが発生しました。処理を中止します。")
                                 isErr = True
                                 GoTo lblEnd
                             End If
                             If (m_ChapterFCSV_cnt = 0) Then
-                                Call AddMessage(Errs, "0", 64, "章節定義ﾌｧｲﾙにﾚｺｰﾄﾞがありませんでした。処理を中止します。")
+                                Call AddMessage(Errs, "0", MsgBoxStyle.Information, "章節定義ﾌｧｲﾙにﾚｺｰﾄﾞがありませんでした。処理を中止します。")
                                 isErr = True
                                 GoTo lblEnd
                             End If
@@ -464,7 +464,7 @@ Public Class frmJalvotec
                             IsPLcsv = True
                             iVal = getPLCSVData(SubFolders(iSubFiles))
                             If (iVal <> 0) Then
-                                Call AddMessage(Errs, "0", 16, "部品表ﾌｧｲﾙの読み込み時にエラーが発生しました。処理を中止します。")
+                                Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "部品表ﾌｧｲﾙの読み込み時にエラーが発生しました。処理を中止します。")
                                 isErr = True
                                 GoTo lblEnd
                             End If
@@ -475,12 +475,12 @@ Public Class frmJalvotec
                 If IsPLcsv Then
                     '部品表ﾌｧｲﾙレコードOK
                     If (m_PLcsv_cnt = 0) Then
-                        Call AddMessage(Errs, "0", 16, "部品表ﾌｧｲﾙにﾚｺｰﾄﾞがありませんでした。処理を中止します。")
+                        Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "部品表ﾌｧｲﾙにﾚｺｰﾄﾞがありませんでした。処理を中止します。")
                         isErr = True
                         GoTo lblEnd
                     End If
                 Else
-                    Call AddMessage(Errs, "0", 16, "部品表ﾌｧｲﾙがありませんでした。処理を中止します。")
+                    Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "部品表ﾌｧｲﾙがありませんでした。処理を中止します。")
                     isErr = True
                     GoTo lblEnd
                 End If
@@ -500,7 +500,7 @@ Public Class frmJalvotec
                 ' Only a warning; illustration names then come from the mapping file and the PDF
                 ' folder alone.
                 If (wIllustFiles.Length = 0) Then
-                    Call AddMessage(Errs, "0", 16, "ｲﾗｽﾄﾌｧｲﾙが存在しないか、ﾚｺｰﾄﾞがありませんでした。")
+                    Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "ｲﾗｽﾄﾌｧｲﾙが存在しないか、ﾚｺｰﾄﾞがありませんでした。")
                 End If
                 '
                 If (m_CHKPDF = "Y") Then
@@ -509,7 +509,7 @@ Public Class frmJalvotec
                     If (m_PDFFolder <> "") Then
                         wPDFFiles = Directory.GetFiles(m_PDFFolder, "*", SearchOption.TopDirectoryOnly)
                         If (wPDFFiles.Length = 0) Then
-                            Call AddMessage(Errs, "0", 16, "PDFﾌｧｲﾙが存在しないか、ﾚｺｰﾄﾞがありませんでした。")
+                            Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "PDFﾌｧｲﾙが存在しないか、ﾚｺｰﾄﾞがありませんでした。")
                         End If
                     Else
                         wPDFFiles = Nothing
@@ -570,11 +570,11 @@ Public Class frmJalvotec
                         End If
                     Next fileIndex
                 Else
-                    Call AddMessage(Errs, "0", 64, "仕様違い目次ファイルがありませんでした。")
+                    Call AddMessage(Errs, "0", MsgBoxStyle.Information, "仕様違い目次ファイルがありませんでした。")
                 End If
                 ' Ensures every book's log block has at least one line.
                 If (Errs.Length = 0) Then
-                    Call AddMessage(Errs, "0", 64, "エラーはありませんでした。処理を終了します。")
+                    Call AddMessage(Errs, "0", MsgBoxStyle.Information, "エラーはありませんでした。処理を終了します。")
 
                 End If
 
@@ -591,7 +591,7 @@ Public Class frmJalvotec
             Next iJobID
 
         Catch ex As Exception
-            Call AddMessage(Errs, "0", 16, "aftama変換処理中にｴﾗｰが発生しました。" & ex.Message)
+            Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "aftama変換処理中にｴﾗｰが発生しました。" & ex.Message)
             isErr = True
         Finally
             ' The normal path has already written each book's block inside the loop, so the log is
@@ -801,7 +801,7 @@ lblEnd:
             Next idata
 
         Catch ex As Exception
-            Call AddMessage(Errs, "0", 16, "目次ﾚｺｰﾄﾞ作成中にｴﾗｰが発生しました。" & ex.Message)
+            Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "目次ﾚｺｰﾄﾞ作成中にｴﾗｰが発生しました。" & ex.Message)
         End Try
 
     End Sub
@@ -828,11 +828,11 @@ lblEnd:
             iRet = getDerivedBooksCSVData(FileName)
 
             If (m_DerivedBooksCSV_cnt = 0) Then
-                Call AddMessage(Errs, "0", 16, "仕様違い目次ファイルにデータがありませんでした。ファイル名" & FileName)
+                Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "仕様違い目次ファイルにデータがありませんでした。ファイル名" & FileName)
                 Return -1
             End If
             If (m_DerivedBooksCSV_cnt = 1) Then
-                Call AddMessage(Errs, "0", 16, "仕様違い目次ファイルにブック関連データ以外のレコードがありませんでした。ファイル名" & FileName)
+                Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "仕様違い目次ファイルにブック関連データ以外のレコードがありませんでした。ファイル名" & FileName)
                 Return -1
             End If
 
@@ -924,7 +924,7 @@ lblEnd:
                 'ページ番号が一致する
                 'ファイル名は複数のこともある
                 If Trim(m_MappingCSV(i).strItem(1)) = "" Then
-                    Call AddMessage(Errs, "0", 16, "ﾏｯﾋﾟﾝｸﾞﾌｧｲﾙ内で、該当するﾌｧｲﾙがありませんでした。　ページ番号" & sPage)
+                    Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "ﾏｯﾋﾟﾝｸﾞﾌｧｲﾙ内で、該当するﾌｧｲﾙがありませんでした。　ページ番号" & sPage)
                     Exit For
                 End If
 
@@ -1215,7 +1215,7 @@ lblEnd:
             End If
 
         Catch ex As Exception
-            Call AddMessage(Errs, "0", 16, "部品表ﾚｺｰﾄﾞ作成中にｴﾗｰが発生しました。" & ex.Message)
+            Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "部品表ﾚｺｰﾄﾞ作成中にｴﾗｰが発生しました。" & ex.Message)
         Finally
             ' A workbook that failed to open still leaves its Excel instance running.
             If xlApp IsNot Nothing Then xlApp.Application.Quit()
@@ -1417,7 +1417,7 @@ lblEnd:
             Next
 
         Catch ex As Exception
-            Call AddMessage(Errs, "0", 16, "ﾘﾌｧﾚﾝｽﾘｽﾄﾚｺｰﾄﾞ作成中にｴﾗｰが発生しました。" & ex.Message)
+            Call AddMessage(Errs, "0", MsgBoxStyle.Critical, "ﾘﾌｧﾚﾝｽﾘｽﾄﾚｺｰﾄﾞ作成中にｴﾗｰが発生しました。" & ex.Message)
         End Try
     End Sub
 

@@ -240,7 +240,7 @@ Public Class frmOHManualBook
                 ' Only the first worksheet is read.
                 oXLSheet = oXlBook.Worksheets(1)
             Else
-                AddMessage(Errs, "0", 64, "分解要領書Excelﾌｧｲﾙがありませんでした。ﾌｧｲﾙ名：" & xlsFile)
+                AddMessage(Errs, "0", MsgBoxStyle.Information, "分解要領書Excelﾌｧｲﾙがありませんでした。ﾌｧｲﾙ名：" & xlsFile)
                 Exit Sub
             End If
             Dim Lp As Integer
@@ -255,19 +255,19 @@ Public Class frmOHManualBook
             BookCode = GetBookCode(xlsFile)
             BookTitle = GetBookTitle(xlsFile)
             If Len(Trim(LangCode)) = 0 Or Len(Trim(BookCode)) = 0 Or Len(Trim(BookTitle)) = 0 Then
-                AddMessage(Errs, "0", 16, "BOOKｺｰﾄﾞ関連ﾃﾞｰﾀに問題があります。分解要領書Excelﾌｧｲﾙ名を確認してください。")
+                AddMessage(Errs, "0", MsgBoxStyle.Critical, "BOOKｺｰﾄﾞ関連ﾃﾞｰﾀに問題があります。分解要領書Excelﾌｧｲﾙ名を確認してください。")
                 Exit Sub
             End If
             ' Folder names are limited to 20 characters. The truncation is logged before the code
             ' is shortened.
             If Len(Trim(BookCode)) > 20 Then
-                AddMessage(Errs, "0", 64, "BOOKｺｰﾄﾞの長さは最大20文字です。20文字をﾌｫﾙﾀﾞ名としました。" & BookCode & "→" & Strings.Left(BookCode, 20))
+                AddMessage(Errs, "0", MsgBoxStyle.Information, "BOOKｺｰﾄﾞの長さは最大20文字です。20文字をﾌｫﾙﾀﾞ名としました。" & BookCode & "→" & Strings.Left(BookCode, 20))
                 BookCode = Strings.Left(BookCode, 20)
             End If
             ' This also rejects characters that cannot appear in a folder name. An empty code
             ' would pass, but it is already rejected above.
             If Not CheckName(BookCode) Then
-                AddMessage(Errs, "0", 16, "BOOKｺｰﾄﾞに半角英数字、「-」「_」以外が使用されています。確認してください。")
+                AddMessage(Errs, "0", MsgBoxStyle.Critical, "BOOKｺｰﾄﾞに半角英数字、「-」「_」以外が使用されています。確認してください。")
                 Exit Sub
             End If
             '出力先フォルダの作成
@@ -345,11 +345,11 @@ Public Class frmOHManualBook
                                 xNode.Attributes.SetNamedItem(attr)
                                 xDoc.DocumentElement.AppendChild(xNode)
                             Else
-                                AddMessage(Errs, "0", 16, "PDFﾌｧｲﾙが存在しないようです。確認してください。ﾌﾞｯｸｺｰﾄﾞ：" + BookCode + "  PDFﾌｧｲﾙ名：" + .Cells(Lp, 1).Text + "_***.pdf")
+                                AddMessage(Errs, "0", MsgBoxStyle.Critical, "PDFﾌｧｲﾙが存在しないようです。確認してください。ﾌﾞｯｸｺｰﾄﾞ：" + BookCode + "  PDFﾌｧｲﾙ名：" + .Cells(Lp, 1).Text + "_***.pdf")
                                 wError = True
                             End If
                         Else
-                            AddMessage(Errs, "0", 16, "PDF File No.に半角英数字、「-」「_」以外が使用されています。確認してください。")
+                            AddMessage(Errs, "0", MsgBoxStyle.Critical, "PDF File No.に半角英数字、「-」「_」以外が使用されています。確認してください。")
                             wError = True
                         End If
                     End If
@@ -365,19 +365,19 @@ Public Class frmOHManualBook
                     ' iRet is always 0 here, because a nonzero value exits earlier.
                     CreateTextFile(m_OutFolder & "\" & BookCode & "\skipindex", iRet)
                 End If
-                AddMessage(Errs, "0", 64, "ブックが作成されました。")
+                AddMessage(Errs, "0", MsgBoxStyle.Information, "ブックが作成されました。")
             Else
                 If Directory.Exists(m_OutFolder & "\" & BookCode) Then
                     Call DeleteFolder(m_OutFolder & "\" & BookCode, True)
                 End If
-                AddMessage(Errs, "0", 64, "ブックは作成されませんでした。")
+                AddMessage(Errs, "0", MsgBoxStyle.Information, "ブックは作成されませんでした。")
             End If
             ' Cleared so the next list file starts with a new document.
             xDoc = Nothing
         Catch ex1 As System.IO.IOException
-            AddMessage(Errs, "0", 16, "分解要領書ﾌﾞｯｸ出力先ﾌｫﾙﾀﾞ削除＆作成処理で問題が発生しました。ﾌｫﾙﾀﾞ名：" & m_OutFolder & "\" & BookCode & " " & ex1.Message)
+            AddMessage(Errs, "0", MsgBoxStyle.Critical, "分解要領書ﾌﾞｯｸ出力先ﾌｫﾙﾀﾞ削除＆作成処理で問題が発生しました。ﾌｫﾙﾀﾞ名：" & m_OutFolder & "\" & BookCode & " " & ex1.Message)
         Catch ex As Exception
-            AddMessage(Errs, "0", 16, "分解要領書ﾌﾞｯｸ作成で問題が発生しました。 ﾌｧｲﾙ名：" & xlsFile & " " & ex.Message)
+            AddMessage(Errs, "0", MsgBoxStyle.Critical, "分解要領書ﾌﾞｯｸ作成で問題が発生しました。 ﾌｧｲﾙ名：" & xlsFile & " " & ex.Message)
 
         Finally
             If oXL IsNot Nothing Then
@@ -494,7 +494,7 @@ L0:
             wDoc.InsertBefore(xmlformat, wDoc.ChildNodes.Item(0))
             CreateIndexDoc = 0
         Catch ex As Exception
-            AddMessage(Errs, "0", 16, "CreateInstanceIndex:" & ex.Message & " 処理を終了します。")
+            AddMessage(Errs, "0", MsgBoxStyle.Critical, "CreateInstanceIndex:" & ex.Message & " 処理を終了します。")
             CreateIndexDoc = -1
         End Try
     End Function
