@@ -63,7 +63,6 @@ Partial Public Class frmCreateMainHTML
                             ' code that reappears after a different one produces a second
                             ' CategoryItem.
                             If StrConv(Trim(.Cells(mXLNo, 1).Text), vbNarrow) <> mBcode Then
-                                mBcode = .Cells(mXLNo, 1).Text
                                 mBcode = StrConv(Trim(.Cells(mXLNo, 1).Text), vbNarrow)
                                 mCategoryItemNode = mJalvotecMainIndex.CreateElement("CategoryItem")
                                 mAttr = mJalvotecMainIndex.CreateAttribute("id_c")

@@ -135,7 +135,6 @@ Partial Public Class frmCreateMainHTML
                 ' rows with the same ID give one item, but the same ID appearing again later gives
                 ' another.
                 If StrConv(Trim(ws.Cells(i, 1).Text), VbStrConv.Narrow, 0) <> sSubject Then
-                    sSubject = ws.Cells(i, 1).Text
                     sSubject = StrConv(Trim(ws.Cells(i, 1).Text), VbStrConv.Narrow, 0)
                     ncatitem = mJalvotecMainIndex.CreateElement("CategoryItem")
                     attrCat = mJalvotecMainIndex.CreateAttribute("id_c")

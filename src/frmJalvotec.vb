@@ -954,7 +954,6 @@ lblEnd:
         ' whatever the file's own extension, since the folder is listed with "*".
         For i = 0 To wIllustFiles.Length - 1
             'PAGE番号の形式が変更になった(複数のハイフンを単一に)
-            wPage = ""
             wPage = Strings.Left(sPage, 7) & "-" & Strings.Right(sPage, 2)
 
             ' The match is a substring test on the name without extension. Example: "1234567--89"
@@ -974,7 +973,6 @@ lblEnd:
             If (m_CHKPDF = "Y") AndAlso wPDFFiles IsNot Nothing Then
                 For i = 0 To wPDFFiles.Length - 1
                     'PAGE番号の形式が変更になった(複数のハイフンを単一に)
-                    wPage = ""
                     wPage = Strings.Left(sPage, 7) & "-" & Strings.Right(sPage, 2)
                     iRet = InStr(Path.GetFileNameWithoutExtension(wPDFFiles(i)), wPage)
                     If iRet > 0 Then
